@@ -1,0 +1,29 @@
+Imports System.Data
+Imports System.Drawing
+Imports System.Windows.Forms
+
+Namespace RgTreeViewNew
+    Public Class NodeNewEventArgm
+        Inherits EventArgs
+
+        Public ReadOnly nod As DataRow
+        Sub New(nod As DataRow)
+            Me.nod = nod
+        End Sub
+
+    End Class
+
+    Public Class NodeDrawItem
+        Public ReadOnly mNode As DataRow
+        ''' <summary>
+        ''' Both areas are Rectangle.Empty until assigned, and Empty.Contains is false for every
+        ''' point.
+        ''' </summary>
+        Public Property CheckedRectagle As Rectangle
+        Public Property TextRectagle As Rectangle
+
+        Public Sub New(node As DataRow)
+            mNode = node
+        End Sub
+    End Class
+End Namespace
