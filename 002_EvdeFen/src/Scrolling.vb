@@ -33,12 +33,12 @@ Public Class Scrolling
                 ' cbSize must be set before every call. The struct is rebuilt so the horizontal
                 ' query does not reuse the vertical result.
                 s.cbSize = Marshal.SizeOf(s)
-                USER32.GetScrollBarInfo(hWnd, USER32.OBJID_VSCROLL, s)
+                USER32.GetScrollBarInfo(hWnd, USER32.OBJID.VSCROLL, s)
                 rectVScroll = New Rectangle(s.rcScrollBar.Left - r.Left, s.rcScrollBar.Top - r.Top, s.rcScrollBar.Right - s.rcScrollBar.Left, s.rcScrollBar.Bottom - s.rcScrollBar.Top)
 
                 s = New USER32.SCROLLBARINFO
                 s.cbSize = Marshal.SizeOf(s)
-                USER32.GetScrollBarInfo(hWnd, USER32.OBJID_HSCROLL, s)
+                USER32.GetScrollBarInfo(hWnd, USER32.OBJID.HSCROLL, s)
                 rectHScroll = New Rectangle(s.rcScrollBar.Left - r.Left, s.rcScrollBar.Top - r.Top, s.rcScrollBar.Right - s.rcScrollBar.Left, s.rcScrollBar.Bottom - s.rcScrollBar.Top)
 
                 DrawBars(hWnd, ScrollPositon.Vertical Or ScrollPositon.Horisontal)
@@ -51,9 +51,9 @@ Public Class Scrolling
             Case &H84
                 ' Compares m.Result, so a bar is picked only if the hit-test result was already
                 ' filled in before this call.
-                If m.Result = CType(USER32.HTVSCROLL, IntPtr) Then
+                If m.Result = CType(USER32.RESULT.HTVSCROLL, IntPtr) Then
                     DrawBars(hWnd, ScrollPositon.Vertical)
-                ElseIf m.Result = CType(USER32.HTHSCROLL, IntPtr) Then
+                ElseIf m.Result = CType(USER32.RESULT.HTHSCROLL, IntPtr) Then
                     DrawBars(hWnd, ScrollPositon.Horisontal)
 
                 End If
@@ -61,12 +61,12 @@ Public Class Scrolling
                 ' The low word of LParam carries the hit-test code. The flags limit repaints to
                 ' one per entry into or exit from a bar instead of one per cursor message.
                 Select Case USER32.PARAM.SignedLOWORD(m.LParam)
-                    Case USER32.HTVSCROLL
+                    Case USER32.RESULT.HTVSCROLL
                         If VSetCursor = False Then
                             VSetCursor = True
                             DrawBars(hWnd, ScrollPositon.Vertical)
                         End If
-                    Case USER32.HTHSCROLL
+                    Case USER32.RESULT.HTHSCROLL
                         If HSetCursor = False Then
                             HSetCursor = True
                             DrawBars(hWnd, ScrollPositon.Horisontal)

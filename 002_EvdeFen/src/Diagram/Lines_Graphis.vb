@@ -379,21 +379,7 @@ Partial Public Class Lines_Graphis
     End Function
 
     Public Function DrawRoundRect(ByVal gr As Graphics, ByVal x As Single, ByVal y As Single, ByVal width As Single, ByVal height As Single, ByVal radius As Single) As Drawing2D.GraphicsPath
-        ' AddArc takes the arc's bounding box, so the radius is doubled into a diameter. Radius 4
-        ' gives 8 × 8 boxes.
-        radius *= 2
-
-        Dim gPath As New Drawing2D.GraphicsPath()
-
-        gPath.StartFigure()
-        gPath.AddArc(x + width - radius, y, radius, radius, 270, 90)
-        gPath.AddArc(x + width - radius, y + height - radius, radius, radius, 0, 90)
-        gPath.AddArc(x, y + height - radius, radius, radius, 90, 90)
-        gPath.AddArc(x, y, radius, radius, 180, 90)
-        ' CloseFigure joins the four arcs with straight edges.
-        gPath.CloseFigure()
-
-        Return gPath
+        Return Functions.DrawRoundRect(New RectangleF(x, y, width, height), radius)
     End Function
 
     Private Function GetColorTrendLabel(ByVal angle As Double) As Color

@@ -13,6 +13,18 @@ Namespace RgTreeViewNew
 
     End Class
 
+    Public Class TreeCaption_EventArgm
+        Inherits EventArgs
+
+        Public ReadOnly caption As String
+        Public ReadOnly nod As DataRow
+        Sub New(caption As String, nod As DataRow)
+            Me.caption = caption
+            Me.nod = nod
+        End Sub
+
+    End Class
+
     Public Class NodeDrawItem
         Public ReadOnly mNode As DataRow
         ''' <summary>

@@ -126,7 +126,7 @@ Public Class RgTabHeader : Inherits UserControl
         Set(value As TabButton())
             ' Assigning Tabs replaces the whole list, not merges into it.
             tabList.Clear()
-            For Each tab In value
+            For Each tab As TabButton In value
                 tabList.Add(tab)
             Next
             NewBuffer()
@@ -139,7 +139,7 @@ Public Class RgTabHeader : Inherits UserControl
         End Get
         Set(value As SpecButton())
             specButtonsList.Clear()
-            For Each tab In value
+            For Each tab As SpecButton In value
                 specButtonsList.Add(tab)
             Next
             NewBuffer()

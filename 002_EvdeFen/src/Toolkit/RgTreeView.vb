@@ -203,11 +203,8 @@ Namespace Toolkit
       ' Collapsed nodes get a right-pointing triangle and expanded nodes a lower-right corner
       ' triangle.
       If node.Nodes.Count <> 0 AndAlso Not node.IsExpanded Then
-        path.AddLines({
-                 New Point(splitRect.X + splitRect.Width / 2, splitRect.Y),
-                 New Point(splitRect.Right, splitRect.Y + splitRect.Height / 2),
-                 New Point(splitRect.X + splitRect.Width / 2, splitRect.Bottom)
-                 })
+        splitRect = Rectangle.FromLTRB(splitRect.X + splitRect.Width \ 2, splitRect.Y, splitRect.Right, splitRect.Bottom)
+        path.AddPath(Functions.GetTrianglePath(splitRect, Enums.Position.Right), False)
       ElseIf node.Nodes.Count <> 0 AndAlso node.IsExpanded Then
         path.AddLines({
                  New Point(splitRect.Right, splitRect.Y),

@@ -261,12 +261,11 @@ Public Class Rg_CheckBox
                             rect.Inflate(-2, -2)
                         End If
 
-                        Using subpath As GraphicsPath = If(State = CheckState.Checked, New GraphicsPath(), Functions.DrawRoundRect(rect, 2.0F))
+                        Using subpath As GraphicsPath = If(State = CheckState.Checked, DrawingFunction.GetCheckPath(rect), Functions.DrawRoundRect(rect, 2.0F))
                             If State = CheckState.Checked Then
                                 ' The tick runs from left-middle to bottom-center to top-right. A
                                 ' 14-pixel box at (x, y) inset by 3 gives (x+3, y+7), (x+7, y+11)
                                 ' and (x+11, y+3).
-                                subpath.AddLines(New Point() {New Point(rect.X, CInt(rect.Y + CDbl(rect.Height) / 2)), New Point(CInt(CDbl(rect.X) + CDbl(rect.Width) / 2), rect.Bottom), New Point(rect.Right, rect.Y)})
                                 gr.DrawPath(p, subpath)
                             Else
                                 b.Color = checkColor

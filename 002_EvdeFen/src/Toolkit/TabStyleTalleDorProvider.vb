@@ -121,21 +121,8 @@ Namespace Toolkit
                 Return result
             End If
         End Function
-        ''' <summary>
-        ''' Factors and Positions must have the same length, and Positions must run from 0 to 1. The
-        ''' factor ramps 0 to 0.5 over the first half, then jumps to 1 at 0.51. At 25% the mix is a
-        ''' quarter end colour; from 51% on it is pure end colour, which gives a hard two-band look.
-        ''' </summary>
         Private Shared Function GetBackgroundBlend() As Blend
-            Dim relativeIntensities As Single() = New Single() {0.0!, 0.5!, 1.0!, 1.0!}
-            Dim relativePositions As Single() = New Single() {0.0!, 0.5!, 0.51!, 1.0!}
-
-            Dim result As Blend = New Blend() With {
-                    .Factors = relativeIntensities,
-            .Positions = relativePositions
-        }
-
-            Return result
+            Return Functions.GetGradientBlend()
         End Function
 
 

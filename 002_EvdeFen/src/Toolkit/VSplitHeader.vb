@@ -1,4 +1,12 @@
 Namespace Toolkit
+Public Class BooleanEventArgm
+    Inherits EventArgs
+    Public Property Value As Boolean
+    Public Sub New(ByVal value As Boolean)
+        Me.Value = value
+    End Sub
+End Class
+
 <Drawing.ToolboxBitmap(GetType(RgButton), "CData.VSplitHeader.bmp")>
 Public Class VSplitHeader
     Inherits Control
