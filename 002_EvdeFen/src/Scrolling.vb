@@ -90,7 +90,7 @@ Public Class Scrolling
         ' The window DC covers the non-client area. The Graphics is disposed before the DC is
         ' released.
         Dim hdc As IntPtr = USER32.GetWindowDC(hWnd)
-        Using g = Graphics.FromHdcInternal(hdc)
+        Using g = Graphics.FromHdc(hdc)
             If (position And ScrollPositon.Vertical) = ScrollPositon.Vertical Then DrawVerticalBar(hWnd, g)
             If (position And ScrollPositon.Horisontal) = ScrollPositon.Horisontal Then DrawHorisontalBar(hWnd, g)
         End Using

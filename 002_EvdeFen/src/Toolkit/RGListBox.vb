@@ -108,7 +108,7 @@ Public Class RGListBox : Inherits ListBox
                 ' GetWindowDC covers the whole window including the frame, so (0,0) is the outer
                 ' corner rather than the client corner.
                 Dim vDC As IntPtr = GetWindowDC(Me.Handle)
-                Using g As Graphics = Graphics.FromHdcInternal(vDC)
+                Using g As Graphics = Graphics.FromHdc(vDC)
                     Using p As New Pen(c)
                         g.DrawRectangle(p, New Rectangle(0, 0, Width - 1, Height - 1))
                     End Using

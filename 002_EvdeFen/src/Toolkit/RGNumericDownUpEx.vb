@@ -253,7 +253,9 @@ Partial Public Class RGNumericDownUpEx : Inherits UserControl
         ' Base painting runs first, then the border is drawn on top through the window DC. That DC
         ' covers the whole window, so the rectangle runs from 0,0 to Width-1, Height-1.
         MyBase.WndProc(m)
-        If m.Msg = WM_PAINT AndAlso BorderStyle <> BorderStyle.None Then
+        ' Mono paints its own frame in the non-client area on WM_NCPAINT, after WM_PAINT, so the
+        ' border is drawn after that message too.
+        If (m.Msg = WM_PAINT OrElse m.Msg = WM_NCPAINT) AndAlso BorderStyle <> BorderStyle.None Then
 
 
             Dim pen_border As Color
@@ -266,7 +268,7 @@ Partial Public Class RGNumericDownUpEx : Inherits UserControl
 
             Dim DevC As IntPtr = GetWindowDC(Handle)
 
-            Using g = Graphics.FromHdcInternal(DevC)
+            Using g = Graphics.FromHdc(DevC)
                 Using P_Border As New Pen(pen_border)
                     g.DrawRectangle(P_Border, New Rectangle(0, 0, Width - 1, Height - 1))
                 End Using

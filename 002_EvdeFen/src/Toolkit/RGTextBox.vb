@@ -127,8 +127,9 @@ Public Class RgTextBox : Inherits TextBox
     Protected Overrides Sub WndProc(ByRef m As Message)
         MyBase.WndProc(m)
         ' The border is painted after the default non-client painting, through the window DC, so
-        ' it covers the standard frame.
-        If m.Msg = WM_NCPAINT AndAlso BorderStyle <> BorderStyle.None Then
+        ' it covers the standard frame. Mono has no non-client area for a TextBox and draws its
+        ' own frame on WM_PAINT (&HF), so the border is painted after that message too.
+        If (m.Msg = WM_NCPAINT OrElse m.Msg = &HF) AndAlso BorderStyle <> BorderStyle.None Then
 
             Dim pen_border As Color
             If Focused Then
@@ -139,7 +140,7 @@ Public Class RgTextBox : Inherits TextBox
 
             Dim DevC As IntPtr = GetWindowDC(Handle)
 
-            Using g = Graphics.FromHdcInternal(DevC)
+            Using g = Graphics.FromHdc(DevC)
                 Using P_Border As New Pen(pen_border)
                     g.DrawRectangle(P_Border, New Rectangle(0, 0, Width - 1, Height - 1))
                 End Using

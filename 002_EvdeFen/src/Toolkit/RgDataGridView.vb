@@ -517,7 +517,7 @@ Public Class RgDataGridView
                 ' so the frame is drawn over the outer edge. Every DC taken here must reach the
                 ' ReleaseDC call below.
                 Dim dc = USER32.GetWindowDC(Handle)
-                Using graphics = Drawing.Graphics.FromHdcInternal(dc)
+                Using graphics = Drawing.Graphics.FromHdc(dc)
                     Using p = New Drawing.Pen(frameColor)
                         ' DrawRectangle covers one pixel more than its width and height. Width - 1
                         ' and Height - 1 keep the frame inside the window; for a 200 pixel wide

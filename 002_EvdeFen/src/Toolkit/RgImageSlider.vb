@@ -482,7 +482,7 @@ Public Class RgImageSlider
         End If
         Dim colorPen = _borderColor
         Dim hdc As IntPtr = GetWindowDC(Me.Handle)
-        Using g As Graphics = Graphics.FromHdcInternal(hdc)
+        Using g As Graphics = Graphics.FromHdc(hdc)
 
             Using borderPen = New Pen(colorPen)
                 ' The window DC starts at the outer corner. Width - 1 and Height - 1 keep the 1 px

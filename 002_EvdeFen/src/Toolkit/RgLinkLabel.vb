@@ -83,7 +83,7 @@ Public Class RgLinkLabel
         End If
         Dim colorPen = _borderColor
         Dim hdc As IntPtr = GetWindowDC(Me.Handle)
-        Using g As Graphics = Graphics.FromHdcInternal(hdc)
+        Using g As Graphics = Graphics.FromHdc(hdc)
 
             Using borderPen = New Pen(colorPen)
                 g.DrawRectangle(borderPen, New Rectangle(0, 0, Me.Width - 1, Me.Height - 1))
