@@ -422,6 +422,14 @@ Public Class ImageEditor
         End If
     End Sub
 
+    ''' <summary>
+    ''' The wheel goes to the focused control, so the image takes the focus under the mouse and
+    ''' the wheel zooms it.
+    ''' </summary>
+    Private Sub pn_image_MouseEnter(sender As Object, e As EventArgs) Handles pn_image.MouseEnter
+        pn_image.Focus()
+    End Sub
+
     Private Sub pn_image_MouseLeave(sender As Object, e As EventArgs) Handles pn_image.MouseLeave
         ' (0,0) tells the host the cursor has left the image.
         RaiseEvent MousePositionChange(Me, New PointArgument(New Point))
