@@ -6,7 +6,8 @@ Imports System.Reflection
 Public Module Dialogs
     ''' <summary>
     ''' Runs action; each modal form it opens is handed to answer (or closed with OK) and its
-    ''' message, or caption for other forms, is returned in order.
+    ''' message, or caption for other forms, is returned in order. An answer of None leaves the
+    ''' form to the answer's own clicks.
     ''' </summary>
     Public Function AnswerDialogs(action As Action, Optional answer As Func(Of Form, DialogResult) = Nothing) As List(Of String)
         Dim messages As New List(Of String)
@@ -19,7 +20,8 @@ Public Module Dialogs
                     seen.Add(form)
                     Dim textField = form.GetType().GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic)
                     messages.Add(If(textField Is Nothing, form.Text, CStr(textField.GetValue(form))))
-                    form.DialogResult = If(answer Is Nothing, DialogResult.OK, answer(form))
+                    Dim result = If(answer Is Nothing, DialogResult.OK, answer(form))
+                    If result <> DialogResult.None Then form.DialogResult = result
                 Next
             End Sub
         timer.Start()
@@ -31,4 +33,33 @@ Public Module Dialogs
         End Try
         Return messages
     End Function
+
+    ''' <summary>
+    ''' The control of that name anywhere inside root, as the form's designer named it.
+    ''' </summary>
+    Public Function Find(Of T As Control)(root As Control, name As String) As T
+        Return DirectCast(root.Controls.Find(name, True).Single(), T)
+    End Function
+
+    ''' <summary>
+    ''' Calls a method that the program reaches but a test cannot name (Protected or Friend).
+    ''' </summary>
+    Public Function CallHidden(target As Object, name As String, ParamArray args As Object()) As Object
+        Dim type = target.GetType()
+        Do
+            Dim method = type.GetMethod(name, BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.DeclaredOnly)
+            If method IsNot Nothing Then Return method.Invoke(target, args)
+            type = type.BaseType
+        Loop
+    End Function
+
+    ''' <summary>
+    ''' A click on a control as the mouse gives it.
+    ''' </summary>
+    Public Sub ClickOn(control As Control)
+        Dim press As New MouseEventArgs(MouseButtons.Left, 1, 2, 2, 0)
+        CallHidden(control, "OnMouseDown", press)
+        CallHidden(control, "OnMouseUp", press)
+        CallHidden(control, "OnClick", EventArgs.Empty)
+    End Sub
 End Module

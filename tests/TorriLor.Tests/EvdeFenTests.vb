@@ -4,18 +4,18 @@ Imports EvdeFen.Toolkit
 Public Class EvdeFenTests
     <Fact>
     Public Sub PanelTakesPaletteColoursAndFollowsPaletteChange()
-        Using manager As New RgManager(), panel As New RgPanel() With {.Style = Enums.Style.Dark}
+        Using manager As New RgManager(), panel As New RgPanel() With {.Style = EvdeFen.Enums.Style.Dark}
             Assert.Equal(Color.FromArgb(41, 56, 70), panel.BackColor)
             Assert.Equal(Color.LightGray, panel.ForeColor)
             Try
-                manager.PaleteType = Enums.PaleteType.Dark
-                Assert.Equal(New Palette_Dark().PanelPalette.GetBackColor(Enums.Style.Dark, Enums.State.Normal), panel.BackColor)
+                manager.PaleteType = EvdeFen.Enums.PaleteType.Dark
+                Assert.Equal(New Palette_Dark().PanelPalette.GetBackColor(EvdeFen.Enums.Style.Dark, EvdeFen.Enums.State.Normal), panel.BackColor)
                 panel.BackColorRg = Color.Green
                 Assert.Equal(Color.Green, panel.BackColor)
                 panel.Enabled = False
-                Assert.Equal(New Palette_Dark().PanelPalette.GetContentColor(Enums.Style.Dark, Enums.State.Disabled), panel.ForeColor)
+                Assert.Equal(New Palette_Dark().PanelPalette.GetContentColor(EvdeFen.Enums.Style.Dark, EvdeFen.Enums.State.Disabled), panel.ForeColor)
             Finally
-                manager.PaleteType = Enums.PaleteType.TalleDor
+                manager.PaleteType = EvdeFen.Enums.PaleteType.TalleDor
             End Try
             Assert.Equal(Color.Green, panel.BackColor)
             Assert.Equal(Color.FromArgb(162, 180, 194), panel.ForeColor)
