@@ -51,10 +51,12 @@ Public Class RgPanelTransporent
         End Set
     End Property
     Private Sub CreateBackgroundImage()
-        ' A zero width or height makes the Bitmap constructor throw.
+        ' A zero width or height makes the Bitmap constructor throw, so an empty panel keeps no
+        ' snapshot and paints its background.
+        If Width <= 0 OrElse Height <= 0 Then bImg = Nothing : Return
         bImg = New Bitmap(Width, Height)
         ' Without a parent the bitmap stays blank, so the panel shows transparent pixels.
-        If Parent IsNot Nothing Then
+        If Parent IsNot Nothing AndAlso Parent.Width > 0 AndAlso Parent.Height > 0 Then
             Using bgImg As New Bitmap(Parent.Width, Parent.Height)
                 Parent.DrawToBitmap(bgImg, New Rectangle(New Point(), New Size(Parent.Width, Parent.Height)))
                 ' Offset is the panel's origin in parent client coordinates. For example, a panel

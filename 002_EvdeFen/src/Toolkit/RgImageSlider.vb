@@ -300,7 +300,9 @@ Public Class RgImageSlider
     ''' currentImageRect must have a positive size, since a Bitmap cannot be zero wide.
     ''' </summary>
     Private Sub CreateBaseImage()
-        If _imageList.Count = 0 Then
+        ' Before the first layout, or at a height under 8 px, the cell is empty and no strip can be
+        ' built; the next height change builds it.
+        If _imageList.Count = 0 OrElse currentImageRect.Width <= 0 OrElse currentImageRect.Height <= 0 Then
             baseImage = Nothing
             Return
         Else
