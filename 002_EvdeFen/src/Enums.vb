@@ -22,7 +22,10 @@ Public Module Enums
         Base = 1
         Alternative
         Dark
-        Win10_Dark
+        ''' <summary>
+        ''' Тёмный стиль в палитрах тот же, что Dark
+        ''' </summary>
+        Win10_Dark = Dark
         CardSeparator
         AliceBlue
     End Enum
