@@ -112,8 +112,9 @@ Public Class ExampleForm
 
         Dim rich As New RgRichTextBox() With {.Dock = DockStyle.Bottom, .Height = 140, .Text = "Выделите текст и нажмите кнопку или Ctrl+B"}
         Dim richTools As New RgRichToolStrip() With {.Dock = DockStyle.Bottom}
-        For Each buttonType In {RichBox.ButtonType.Bold, RichBox.ButtonType.Italic, RichBox.ButtonType.Underline, RichBox.ButtonType.Strikeout, RichBox.ButtonType.HAlignmentCentr, RichBox.ButtonType.Bullet}
-            richTools.Items.Add(New RgRichToolButton() With {.ButtonType = buttonType})
+        For Each button In {(RichBox.ButtonType.Bold, "Ж"), (RichBox.ButtonType.Italic, "К"), (RichBox.ButtonType.Underline, "Ч"),
+                            (RichBox.ButtonType.Strikeout, "З"), (RichBox.ButtonType.HAlignmentCentr, "По центру"), (RichBox.ButtonType.Bullet, "Список")}
+            richTools.Items.Add(New RgRichToolButton() With {.ButtonType = button.Item1, .Text = button.Item2})
         Next
         rich.RG_ToolBox = richTools
         page.Controls.AddRange({grid, tree, treeNew, richTools, rich})

@@ -62,6 +62,12 @@ Partial Public Class AutoComplitTextBox : Inherits UserControl
         ' or click, and when the only match equals the text.
         dropDown.AutoClose = False
     End Sub
+    ''' <summary>
+    ''' The drop-down is no child of the control: it is disposed with it, not left to the finalizer.
+    ''' </summary>
+    Private Sub AutoComplitTextBox_Disposed(sender As Object, e As EventArgs) Handles Me.Disposed
+        If dropDown IsNot Nothing Then dropDown.Dispose()
+    End Sub
     Private Sub SetRgStyle(sender As Object, e As EventArgs)
         _focusBorderColor = RgManager.GetBorderSelectedColor
         Invalidate()
