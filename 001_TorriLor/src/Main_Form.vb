@@ -3,8 +3,6 @@
 ''' </summary>
 Public Class Main_Form
 
-    Private ReadOnly brands As New List(Of Brand)
-
     Private ReadOnly Property SelectedBrand As Brand
         Get
             Return TryCast(lst_brands.SelectedItem, Brand)
@@ -33,7 +31,9 @@ Public Class Main_Form
     End Sub
 
     Private Sub lst_reports_DrawItem(sender As Object, e As DrawItemEventArgs) Handles lst_reports.DrawItem
-        e.Graphics.FillRectangle(New SolidBrush(lst_reports.BackColor), e.Bounds)
+        Using back As New SolidBrush(lst_reports.BackColor)
+            e.Graphics.FillRectangle(back, e.Bounds)
+        End Using
         If e.Index < 0 Then Return
         DirectCast(lst_reports.Items(e.Index), Report).DrawReportItem(e, lst_reports.ClientSize.Width)
     End Sub
@@ -41,8 +41,8 @@ Public Class Main_Form
     Private Sub btn_addBrand_Click(sender As Object, e As EventArgs) Handles btn_addBrand.Click
         Using dlg As New Caption_Dlg With {.Text = "Новая марка", .Caption = "Наименование марки"}
             If dlg.ShowDialog(Me) <> DialogResult.OK Then Return
-            Dim mBrand As New Brand(dlg.TextValue) With {.Id = If(brands.Count = 0, 1, brands.Max(Function(b) b.Id) + 1)}
-            brands.Add(mBrand)
+            Dim brands = lst_brands.Items.Cast(Of Brand)()
+            Dim mBrand As New Brand(dlg.TextValue) With {.Id = If(brands.Any(), brands.Max(Function(b) b.Id) + 1, 1)}
             lst_brands.Items.Add(mBrand)
             lst_brands.SelectedItem = mBrand
         End Using

@@ -136,9 +136,12 @@ Public Class RgTabControl
     End Sub
 
     Protected Overrides Sub OnPaint(e As PaintEventArgs)
-        Dim back = If(RgManager.GetPaleteType = Enums.PaleteType.Windows OrElse RgManager.GetBasePalette Is Nothing OrElse Parent Is Nothing,
-                      If(Parent Is Nothing, SystemColors.Control, Parent.BackColor),
-                      RgManager.GetBasePalette.PanelPalette.GetBackColor(_rgStyle, Enums.State.Normal))
+        ' The parent's colour under the Windows palette or without one, the palette's panel colour otherwise.
+        Dim basePalette = RgManager.GetBasePalette()
+        Dim back = If(Parent Is Nothing, SystemColors.Control, Parent.BackColor)
+        If Parent IsNot Nothing AndAlso basePalette IsNot Nothing AndAlso RgManager.GetPaleteType <> Enums.PaleteType.Windows Then
+            back = basePalette.PanelPalette.GetBackColor(_rgStyle, Enums.State.Normal)
+        End If
         e.Graphics.Clear(back)
         If TabCount = 0 Then Return
 

@@ -10,14 +10,10 @@ Namespace License
 ''' Менеджер лицензии программы; здесь только отправка отчёта об ошибке разработчику
 ''' </summary>
 Public Class Manager
-    Private ReadOnly connection As SqlConnection
-    Private ReadOnly checkLicense As Boolean
-    Private ReadOnly silent As Boolean
-
+    ''' <summary>
+    ''' Подключение и режимы проверки лицензии; отправке отчета они не нужны
+    ''' </summary>
     Public Sub New(ByVal connection As SqlConnection, ByVal checkLicense As Boolean, ByVal silent As Boolean)
-        Me.connection = connection
-        Me.checkLicense = checkLicense
-        Me.silent = silent
     End Sub
 
     ''' <summary>
