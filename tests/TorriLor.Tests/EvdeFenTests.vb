@@ -4,18 +4,18 @@ Imports EvdeFen.Toolkit
 Public Class EvdeFenTests
     <Fact>
     Public Sub PanelTakesPaletteColoursAndFollowsPaletteChange()
-        Using manager As New RgManager(), panel As New RgPanel() With {.Style = EvdeFen.Enums.Style.Dark}
+        Using panel As New RgPanel() With {.Style = EvdeFen.Enums.Style.Dark}
             Assert.Equal(Color.FromArgb(41, 56, 70), panel.BackColor)
             Assert.Equal(Color.LightGray, panel.ForeColor)
             Try
-                manager.PaleteType = EvdeFen.Enums.PaleteType.Dark
+                Manager.PaleteType = EvdeFen.Enums.PaleteType.Dark
                 Assert.Equal(New Palette_Dark().PanelPalette.GetBackColor(EvdeFen.Enums.Style.Dark, EvdeFen.Enums.State.Normal), panel.BackColor)
                 panel.BackColorRg = Color.Green
                 Assert.Equal(Color.Green, panel.BackColor)
                 panel.Enabled = False
                 Assert.Equal(New Palette_Dark().PanelPalette.GetContentColor(EvdeFen.Enums.Style.Dark, EvdeFen.Enums.State.Disabled), panel.ForeColor)
             Finally
-                manager.PaleteType = EvdeFen.Enums.PaleteType.TalleDor
+                Manager.PaleteType = EvdeFen.Enums.PaleteType.TalleDor
             End Try
             Assert.Equal(Color.Green, panel.BackColor)
             Assert.Equal(Color.FromArgb(162, 180, 194), panel.ForeColor)
@@ -24,7 +24,9 @@ Public Class EvdeFenTests
 
     <Fact>
     Public Sub IconFontsLoadFromResources()
-        Using manager As New RgManager(), awesome = RgManager.GetFont("FontAwesome", 12), ionicons = RgManager.GetFont("ionicons", 12)
+        ' The fonts are those of the manager the tests hold.
+        Dim held = Manager
+        Using awesome = RgManager.GetFont("FontAwesome", 12), ionicons = RgManager.GetFont("ionicons", 12)
             Assert.Equal("FontAwesome", awesome.FontFamily.Name)
             Assert.Equal("Ionicons", ionicons.FontFamily.Name)
         End Using

@@ -155,7 +155,8 @@ End Class
 Public Class ProgramTests
     <Fact>
     Public Sub MainWindowAddsBrandAndReportCard()
-        Using main As New Main_Form With {.StartPosition = FormStartPosition.Manual, .Location = Point.Empty}
+        Dim main = MainWindow
+        Try
             main.Show()
             Dim tools = Find(Of ToolStrip)(main, "ts_main")
             Dim answers = AnswerDialogs(Sub() tools.Items("btn_addBrand").PerformClick(),
@@ -194,7 +195,9 @@ Public Class ProgramTests
                 End Using
                 Assert.Equal(RgManager.GetBaseSelectedColor().ToArgb(), shot.GetPixel(0, 0).ToArgb())
             End Using
-        End Using
+        Finally
+            main.Hide()
+        End Try
     End Sub
 
     <Fact>
