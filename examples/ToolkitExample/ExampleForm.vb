@@ -19,7 +19,8 @@ Public Class ExampleForm
         palette.DropDownItems.Add("Dark", Nothing, Sub() manager.PaleteType = EvdeFen.Enums.PaleteType.Dark)
         Dim colours As New RgColorStripMenuItem() With {.ToolTipText = "Цвет выделения", .ColorItems = {Color.Orange, Color.SteelBlue, Color.SeaGreen, Color.Crimson}}
         AddHandler colours.SelectColor, Sub(s, e) manager.BaseSelectedColor = e.Color
-        menu.Items.AddRange({palette, colours})
+        palette.DropDownItems.Add(colours)
+        menu.Items.Add(palette)
 
         Dim tools As New RgToolStrip()
         tools.Items.Add("Новый")

@@ -112,7 +112,8 @@ Public Class RgColorStripMenuItem
 
 	Protected Overrides Sub OnMouseMove(e As MouseEventArgs)
 		MyBase.OnMouseMove(e)
-		mMousePosition = e.Location
+		' In the item's coordinates: Mono's ToolStrip gives e.Location in the strip's.
+		mMousePosition = Owner.PointToClient(Control.MousePosition) - New Size(Bounds.Location)
 
 		' Redraws only when the hovered swatch changes, not on every mouse move.
 		For n As Integer = 0 To mRectagles.Count - 1
@@ -142,7 +143,7 @@ Public Class RgColorStripMenuItem
 		End If
 
 		For n As Integer = 0 To mRectagles.Count - 1
-			If mRectagles(n).Contains(e.Location) Then
+			If mRectagles(n).Contains(Owner.PointToClient(Control.MousePosition) - New Size(Bounds.Location)) Then
 				RaiseEvent SelectColor(Me, New SelectColor_EventArgs(Me._colorItems(n), n))
 				Exit For
 			End If
@@ -163,21 +164,23 @@ Public Class RgColorStripMenuItem
 	Protected Overrides Sub OnPaint(ByVal e As System.Windows.Forms.PaintEventArgs)
 		MyBase.OnPaint(e)
 		e.Graphics.SmoothingMode = SmoothingMode.AntiAlias
+		' The item's own rectangle: Mono hands every item the strip's clip, in the strip's coordinates.
+		Dim itemRect As New Rectangle(Point.Empty, Me.Size)
 
 		If Me.Selected Then
 			Using b As New SolidBrush(Color.White)
-				e.Graphics.FillRectangle(b, e.ClipRectangle)
+				e.Graphics.FillRectangle(b, itemRect)
 				b.Color = Me.mSelectColor
 
 				Using p As New Pen(b)
-					e.Graphics.DrawRectangle(p, New Rectangle(e.ClipRectangle.X + 1, e.ClipRectangle.Y, e.ClipRectangle.Width - 2, e.ClipRectangle.Height - 1))
+					e.Graphics.DrawRectangle(p, New Rectangle(itemRect.X + 1, itemRect.Y, itemRect.Width - 2, itemRect.Height - 1))
 				End Using
 			End Using
 		End If
 
 		' Swatches start 30 pixels in, past the image margin, plus 6 more.
 		Dim offsetLeft As Integer = 30
-		Dim mRectagle As New Rectangle(e.ClipRectangle.X + offsetLeft, e.ClipRectangle.Y, e.ClipRectangle.Width - offsetLeft - 1, e.ClipRectangle.Height)
+		Dim mRectagle As New Rectangle(itemRect.X + offsetLeft, itemRect.Y, itemRect.Width - offsetLeft - 1, itemRect.Height)
 		Dim mWidth As Integer = Me._colorWidth * Me._colorItems.Count + Me._interval * Me._colorItems.Count - 1
 
 		mRectagle.X = mRectagle.X + 6
