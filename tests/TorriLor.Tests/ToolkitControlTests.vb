@@ -35,6 +35,19 @@ Public Class ToolkitControlTests
     End Sub
 
     <Fact>
+    Public Sub NumericTextBoxKeepsTypedDigitsInOrder()
+        Using form As New Form()
+            Dim box = Shown(form, New RgNumericTextBox() With {.DecimalPlaces = 2})
+            box.Focus()
+            box.SelectAll()
+            For Each ch In "123"
+                CallHidden(box, "WndProc", Message.Create(box.Handle, &H102, New IntPtr(AscW(ch)), IntPtr.Zero))
+            Next
+            Assert.Equal("123" & box.decimalSeparator & "00", box.Text)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub AutoCompleteMarksCompletionAndSuggests()
         Using form As New Form()
             Dim complete = Shown(form, New AutoComplitTextBox() With {.Width = 200})

@@ -46,11 +46,12 @@ Public Class RgNumericTextBox : Inherits RgTextBox
     Protected Overrides Sub OnTextChanged(e As EventArgs)
         ' Unparsable text becomes 0. The format uses a leading zero, no parentheses and no digit
         ' grouping: 0.5 at 2 places gives "0.50". The Text assignment re-enters this method once,
-        ' finds equal text and stops.
+        ' finds equal text and stops. It moves the caret, which goes back after the character just typed.
         Dim tmp = 0R
         Double.TryParse(Text, tmp)
         Dim newText = FormatNumber(tmp, Me.DecimalPlaces, TriState.True, TriState.False, TriState.False)
-        If Text <> newText Then Text = newText
+        Dim caret = SelectionStart
+        If Text <> newText Then Text = newText : SelectionStart = caret
         MyBase.OnTextChanged(e)
     End Sub
 End Class
