@@ -46,7 +46,8 @@ Public Class RgNumericTextBox : Inherits RgTextBox
     Protected Overrides Sub OnTextChanged(e As EventArgs)
         ' Unparsable text becomes 0. The format uses a leading zero, no parentheses and no digit
         ' grouping: 0.5 at 2 places gives "0.50". The Text assignment re-enters this method once,
-        ' finds equal text and stops. It moves the caret, which goes back after the character just typed.
+        ' finds equal text and stops. It moves the caret, which goes back after the character just
+        ' typed.
         Dim tmp = 0R
         Double.TryParse(Text, tmp)
         Dim newText = FormatNumber(tmp, Me.DecimalPlaces, TriState.True, TriState.False, TriState.False)
