@@ -1,13 +1,6 @@
 Imports EvdeFen.Toolkit
 
 Public Class BorderTests
-    Private Shared Sub Pump()
-        For i = 1 To 10
-            Application.DoEvents()
-            Threading.Thread.Sleep(30)
-        Next
-    End Sub
-
     ''' <summary>
     ''' The colours of the control's outline as they are on the screen: top, left, right and bottom.
     ''' </summary>

@@ -54,6 +54,28 @@ Public Module Dialogs
     End Function
 
     ''' <summary>
+    ''' Lets the shown windows take and paint what is queued for them.
+    ''' </summary>
+    Public Sub Pump()
+        For i = 1 To 10
+            Application.DoEvents()
+            Threading.Thread.Sleep(30)
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' The colour of one point of the screen, as ARGB.
+    ''' </summary>
+    Public Function ScreenColour(point As Point) As Integer
+        Using shot As New Bitmap(1, 1)
+            Using gr = Graphics.FromImage(shot)
+                gr.CopyFromScreen(point, Point.Empty, New Size(1, 1))
+            End Using
+            Return shot.GetPixel(0, 0).ToArgb()
+        End Using
+    End Function
+
+    ''' <summary>
     ''' A click on a control as the mouse gives it.
     ''' </summary>
     Public Sub ClickOn(control As Control)

@@ -164,26 +164,17 @@ Public Class ToolkitControlTests
             Dim selected As New List(Of Integer)
             AddHandler colours.SelectColor, Sub(s, e) selected.Add(e.Index)
             palette.ShowDropDown()
-            For i = 1 To 10
-                Application.DoEvents()
-                Threading.Thread.Sleep(20)
-            Next
+            Pump()
 
             ' The third swatch's centre, 44 px into the item plus a step of 20 for each swatch before it.
             Dim inStrip = colours.Bounds.Location + New Size(44 + 2 * 20, colours.Height \ 2)
             Dim onScreen = palette.DropDown.PointToScreen(inStrip)
-            Using shot As New Bitmap(1, 1)
-                Using gr = Graphics.FromImage(shot)
-                    gr.CopyFromScreen(onScreen, Point.Empty, New Size(1, 1))
-                End Using
-                Assert.Equal(Color.SeaGreen.ToArgb(), shot.GetPixel(0, 0).ToArgb())
-            End Using
+            Assert.Equal(Color.SeaGreen.ToArgb(), ScreenColour(onScreen))
 
             ' Mono's drop-down hands its item the pointer in the strip's coordinates.
             Cursor.Position = onScreen
-            Dim press As New MouseEventArgs(MouseButtons.Left, 1, inStrip.X, inStrip.Y, 0)
             CallHidden(palette.DropDown, "OnMouseMove", New MouseEventArgs(MouseButtons.None, 0, inStrip.X, inStrip.Y, 0))
-            CallHidden(palette.DropDown, "OnMouseDown", press)
+            CallHidden(palette.DropDown, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, inStrip.X, inStrip.Y, 0))
             palette.HideDropDown()
             Assert.Equal({2}, selected)
         End Using

@@ -184,17 +184,9 @@ Public Class ProgramTests
             Assert.Equal("Toyota", report.BrandCaption)
 
             ' The card is drawn in the list: its face is in the selection colour.
-            For i = 1 To 10
-                Application.DoEvents()
-                Threading.Thread.Sleep(20)
-            Next
+            Pump()
             Dim rect = reports.GetItemRectangle(0)
-            Using shot As New Bitmap(1, 1)
-                Using gr = Graphics.FromImage(shot)
-                    gr.CopyFromScreen(reports.PointToScreen(New Point(rect.X + 20, rect.Y + 5)), Point.Empty, New Size(1, 1))
-                End Using
-                Assert.Equal(RgManager.GetBaseSelectedColor().ToArgb(), shot.GetPixel(0, 0).ToArgb())
-            End Using
+            Assert.Equal(RgManager.GetBaseSelectedColor().ToArgb(), ScreenColour(reports.PointToScreen(New Point(rect.X + 20, rect.Y + 5))))
         Finally
             main.Hide()
         End Try
