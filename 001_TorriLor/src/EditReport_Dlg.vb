@@ -90,6 +90,7 @@ Public Class EditReport_Dlg
         Try
             With img_auto
                 .Picture = GetImageFromFile(ofd_images.FileName)
+                .ChangeData = True
                 .ButtonDeleteShow = True
                 .ButtonEditShow = True
                 .ButtonViewShow = False
@@ -132,6 +133,7 @@ Public Class EditReport_Dlg
             End If
             ValidateOk()
         End If
+        editform.Dispose()
     End Sub
 
     Private Sub img_auto_ButtonDeleteClick(sender As Object, e As EventArgs) Handles img_auto.ButtonDeleteClick

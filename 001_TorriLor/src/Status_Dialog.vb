@@ -36,11 +36,11 @@ Public MustInherit Class Status_Dialog
 
     Private Sub bw_run_RunWorkerCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles bw_run.RunWorkerCompleted
         ' The window always closes, even after an error. The completion step runs only when the
-        ' work raised no error and set e.Result to something other than Nothing.
+        ' work raised no error, was not cancelled and set e.Result to something other than Nothing.
         If e.Error IsNot Nothing Then
             LogWrite(e.Error)
             MsgBox(e.Error.Message, vbCritical)
-        ElseIf e.Result IsNot Nothing Then
+        ElseIf Not e.Cancelled AndAlso e.Result IsNot Nothing Then
             Run_RunWorkerCompleted(bw_run, e)
         End If
         Me.Close()

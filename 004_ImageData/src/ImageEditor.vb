@@ -116,10 +116,11 @@ Public Class ImageEditor
     Private IsTool As Boolean
 
     ''' <summary>
-    ''' Appends the action and makes it the current one. Setting Change also refreshes the undo/redo
-    ''' state.
+    ''' Drops the undone actions after the current one, appends the action and makes it the current
+    ''' one. Setting Change also refreshes the undo/redo state.
     ''' </summary>
     Private Sub SetAction(tool As Tool)
+        mActionList.RemoveRange(mActionIndex + 1, mActionList.Count - mActionIndex - 1)
         mActionList.Add(tool)
         mActionIndex = mActionList.Count - 1
         Change = True
@@ -127,7 +128,7 @@ Public Class ImageEditor
 
     Public ReadOnly Property ActionCount As Integer
         Get
-            Return mCaptionTools.Count
+            Return mActionList.Count
         End Get
     End Property
 
@@ -192,7 +193,7 @@ Public Class ImageEditor
 
         If IsTool AndAlso Not mActiveTool Is Nothing Then
             If mActiveTool.IsCreate Then
-                DrawCreatedTool(e.Graphics, mActiveTool, pn_base.PointToClient(Control.MousePosition))
+                DrawCreatedTool(e.Graphics, mActiveTool, pn_image.PointToClient(Control.MousePosition))
             Else
                 DrawActiveTool(e.Graphics, mActiveTool)
             End If
@@ -530,6 +531,7 @@ Public Class ImageEditor
     ''' </summary>
     Public Sub ClearCurrentTool()
         RaiseEvent ToolsActiveFinish(Me, New EventArgs)
+        mActiveTool = Nothing
         Me.IsTool = False
         mProperty.Enabled = False
         pn_image.Cursor = Cursors.Default
@@ -668,6 +670,9 @@ Public Class ImageEditor
 
     Public Sub SetImage(picture As Bitmap)
         mElements.Clear()
+        ' The history belongs to the previous image.
+        mActionList.Clear()
+        mActionIndex = -1
         Change = False
         sourcePicture = picture
         ' Edits are made on a clone, and sourcePicture keeps the caller's bitmap. The picture must

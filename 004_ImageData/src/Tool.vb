@@ -412,8 +412,9 @@ Public Class Geometry
         Dim p1 As Point = If(a.Y <= b.Y, a, b)
         Dim p2 As Point = If(a.Y <= b.Y, b, a)
 
-        ' Точка выше или ниже сегмента по Y
-        If point.Y < p1.Y OrElse point.Y > p2.Y Then
+        ' Точка выше или ниже сегмента по Y; конец с большей Y относится к соседнему ребру, так что
+        ' вершина считается один раз, а горизонтальное ребро не пересекается
+        If point.Y < p1.Y OrElse point.Y >= p2.Y Then
             Return False
         End If
 

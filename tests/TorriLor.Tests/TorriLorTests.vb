@@ -51,6 +51,31 @@ Public Class TorriLorTests
     End Sub
 
     <Fact>
+    Public Sub SaveWritesCarPictureReplacedThroughAdd()
+        Dim report As New Report(1, "Toyota") With {.ModelCaption = "Corolla", .Year = 2015, .Comment = "текст", .PicturePath = PictureFile(Color.Green)}
+        Using dlg As New EditReport_Dlg(report)
+            dlg.Show()
+            Dim files = CType(dlg.GetType().GetField("_ofd_images", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(dlg), OpenFileDialog)
+            files.FileName = PictureFile(Color.Red)
+            ' The replace question is answered Yes; the file dialog opens the file set above.
+            AnswerDialogs(Sub() ClickOn(Find(Of Control)(Find(Of ImageControl)(dlg, "img_auto"), "btn_add")),
+                Function(f)
+                    If f.GetType().Name = "MessageBoxForm" Then Return DialogResult.Yes
+                    f.Controls.OfType(Of Button)().First(Function(b) b.Text.Contains("Open")).PerformClick()
+                    Return DialogResult.None
+                End Function)
+            Find(Of RgTextBox)(dlg, "txt_comment").Text = "новый снимок"
+            Find(Of RgButton)(dlg, "btn_ok").PerformClick()
+            Assert.Equal(DialogResult.OK, dlg.DialogResult)
+        End Using
+
+        Assert.True(report.PhotoChange)
+        Using saved As New Bitmap(report.PicturePath)
+            Assert.Equal(Color.Red.ToArgb(), saved.GetPixel(5, 5).ToArgb())
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub SaveRefusesEachMissingOrWrongField()
         Dim cases = {({"", "2015", "текст"}, "Не указана модель автомобиля"),
                      ({"Corolla", "1969", "текст"}, "Год выпуска уж больно старый"),
@@ -126,6 +151,10 @@ Public Class TorriLorTests
         Public Overrides Sub Run_DoWork(bw As BackgroundWorker, e As DoWorkEventArgs)
             bw.ReportProgress(50)
             If CStr(e.Argument) = "fail" Then Throw New InvalidOperationException("фоновая работа упала")
+            If CStr(e.Argument) = "cancel" Then
+                e.Cancel = True
+                Return
+            End If
             e.Result = "готово " & CStr(e.Argument)
         End Sub
         Public Overrides Sub Run_RunWorkerCompleted(bw_run As BackgroundWorker, e As RunWorkerCompletedEventArgs)
@@ -139,6 +168,12 @@ Public Class TorriLorTests
         Dim answer = Function(f As Form) If(TypeOf f Is WorkDialog, DialogResult.None, DialogResult.OK)
         Using dlg As New WorkDialog With {.Arguments = "1"}
             Assert.DoesNotContain("фоновая работа упала", AnswerDialogs(Sub() dlg.ShowDialog(), answer))
+        End Using
+        Assert.Equal("готово 1", WorkDialog.Completed)
+
+        ' A cancelled run closes the window with no message and no completion step.
+        Using dlg As New WorkDialog With {.Arguments = "cancel"}
+            Assert.Empty(AnswerDialogs(Sub() dlg.ShowDialog(), answer))
         End Using
         Assert.Equal("готово 1", WorkDialog.Completed)
 
