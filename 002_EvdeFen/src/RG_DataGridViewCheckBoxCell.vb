@@ -40,8 +40,8 @@ Public Class RG_DataGridViewCheckBoxCell
         Dim r As Rectangle = New Rectangle(CInt(cellBounds.X + cellBounds.Width / 2 - Me.CheckboxWidth / 2), CInt(cellBounds.Y + cellBounds.Height / 2 - Me.CheckboxHeight / 2), Me.CheckboxWidth, Me.CheckboxHeight)
         r.Offset(-1, -1)
 
-        ' Nothing counts as unchecked. Any other value goes through CBool.
-        Dim c As Boolean = value IsNot Nothing AndAlso CBool(value)
+        ' Nothing and DBNull count as unchecked. Any other value goes through CBool.
+        Dim c As Boolean = value IsNot Nothing AndAlso Not IsDBNull(value) AndAlso CBool(value)
 
         ' The smoothing mode is restored at the end so later painting on the shared Graphics is
         ' not antialiased.

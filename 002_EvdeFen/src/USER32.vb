@@ -51,7 +51,7 @@ Public Class USER32
         ''' when the top bit of high is set.
         ''' </summary>
         Public Shared Function FromLowHighUnsigned(ByVal low As Integer, ByVal high As Integer) As IntPtr
-            Return CType(CLng(CType(ToInt(low, high), UInteger)), IntPtr)
+            Return CType(CLng(ToInt(low, high)) And &HFFFFFFFFL, IntPtr)
         End Function
 
         Public Shared Function ToInt(ByVal low As Integer, ByVal high As Integer) As Integer
@@ -111,7 +111,8 @@ Public Class USER32
         End Function
 
         Public Shared Function ToUInt(ByVal param As IntPtr) As UInteger
-            Return CType(CInt(param), UInteger)
+            ' The low 32 bits are taken as they are, so -1 gives &HFFFFFFFF.
+            Return CUInt(param.ToInt64() And &HFFFFFFFFL)
         End Function
 
         Public Shared Function FromPoint(ByVal point As POINT) As IntPtr

@@ -264,8 +264,8 @@ Partial Public Class Lines_Graphis
             End Using
         End If
 
-        'Рисуем сами графики
-        If ValuesList.Count Then
+        'Рисуем сами графики: линии нужно хотя бы две точки
+        If ValuesList.Count > 1 Then
             ' Inset 4 px so the 4 px halo pen is not cut off at the plot edge. This is undone
             ' after drawing.
             r.Inflate(-4, -4)
@@ -350,6 +350,8 @@ Partial Public Class Lines_Graphis
                         brush.Color = GetColorTrendLabel(a.Value)
                         e.Graphics.DrawString(StrCorners_Grad, FontCorners, brush, Corners_Rect, sf)
                     End Using
+                    FontCorners.Dispose()
+                    pPath.Dispose()
                     e.Graphics.ResetClip()
 
                 End Using

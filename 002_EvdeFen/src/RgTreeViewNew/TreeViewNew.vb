@@ -134,14 +134,14 @@ Public Class TreeViewNew
                     _DS = New DS_TreeView
                     _tableNodes = _DS.Tables("NodeItem")
                 End If
-
-                ' Setting DataMember raises DataMemberChanged, and its handler calls CreateBuffer,
-                ' so the new table gets drawn.
-                bs_Nodes = New BindingSource
-                bs_Nodes.DataSource = _DS
-                bs_Nodes.DataMember = _tableNodes.TableName
-                FL_SET = False
             End If
+
+            ' Setting DataMember raises DataMemberChanged, and its handler calls CreateBuffer,
+            ' so the new table gets drawn.
+            bs_Nodes = New BindingSource
+            bs_Nodes.DataSource = _DS
+            bs_Nodes.DataMember = _tableNodes.TableName
+            FL_SET = False
         End Set
     End Property
 
@@ -309,7 +309,8 @@ Public Class TreeViewNew
 
             ' The row is first matched by id among visible rows. If it is hidden, its collapsed
             ' ancestors are expanded and the buffer is rebuilt so it gains a draw index. If it is
-            ' still not found, the selection stays as it was.
+            ' still not found, or is Nothing, the selection stays as it was.
+            If value Is Nothing Then Return
             For index = 0 To drawNodes.Count - 1
                 If value("id") = drawNodes.Values(index).mNode("id") Then
                     SelectIndex = index
@@ -319,7 +320,7 @@ Public Class TreeViewNew
 
             If value IsNot Nothing AndAlso value("parentId") > 0 Then
                 Dim roots = _tableNodes.Select("id=" & value("parentId"))
-                While roots.Count <> 0 AndAlso roots(0)("parentId") > 0 AndAlso roots(0)("expand") = False
+                While roots.Count <> 0
                     roots(0)("expand") = True
                     roots = _tableNodes.Select("id=" & roots(0)("parentId"))
                 End While
@@ -1012,7 +1013,9 @@ Public Class TreeViewNew
 
             If MultiSelect AndAlso (fl_Cntrl OrElse fl_Shift) Then
 
-                If fl_Cntrl Then
+                If selectInd = -1 Then
+                    ' Empty space below the last row adds nothing to the selection.
+                ElseIf fl_Cntrl Then
 
                     ' The first Ctrl click also adds the anchor row, so both the previously
                     ' current row and the clicked row end up selected.
@@ -1055,7 +1058,8 @@ Public Class TreeViewNew
                 MultiSelectedIdList.Clear()
                 If selectInd > -1 Then
                     If drawNodes.Values(selectInd).CheckedRectagle.Contains(clientPoint) Then
-                        drawNodes.Values(selectInd).mNode("checked") = Not drawNodes.Values(selectInd).mNode("checked")
+                        ' A null value is drawn unchecked, so a click checks it.
+                        drawNodes.Values(selectInd).mNode("checked") = IsDBNull(drawNodes.Values(selectInd).mNode("checked")) OrElse Not drawNodes.Values(selectInd).mNode("checked")
                         CreateBuffer()
                         RaiseEvent CheckedChange(Me, New NodeNewEventArgm(drawNodes.Values(selectInd).mNode))
                     Else
@@ -1644,7 +1648,7 @@ Public Class TreeViewNew
         Dim row = _tableNodes.NewRow
         row("caption") = caption
         row("parentId") = parentId
-        row("position") = _tableNodes.Select("parentId=0").Count
+        row("position") = _tableNodes.Select("parentId=" & parentId).Count
         _tableNodes.Rows.Add(row)
         If ifCreateBuffer Then
             CreateBuffer()
@@ -1686,7 +1690,7 @@ Public Class TreeViewNew
             Next
         End If
 
-        If SelectIndex = ind Then SelectIndex += 1
+        If ind > -1 AndAlso SelectIndex >= ind Then SelectIndex += 1
     End Sub
 
     Public Function HitTest(location As Point, Optional fromTextOnly As Boolean = False) As DataRow
@@ -1873,9 +1877,14 @@ Public Class TreeViewNew
 #Region "Sort"
     Public Sub Sort(parentId As Integer, Optional fieldName As String = "caption", Optional isDesk As Boolean = False)
         Dim seletRow = SelectNode
+        Dim multiRows = If(MultiSelectedIdList.Count = 0, {}, SelectedNodes)
         Sorted(parentId, fieldName, isDesk)
         CreateBuffer()
         ' Draw indexes change after sorting, so the selection is restored by row.
+        MultiSelectedIdList.Clear()
+        For Each row In multiRows
+            MultiSelectedIdList.Add(GetDrawIndex(row("id")))
+        Next
         SelectNode = seletRow
     End Sub
 

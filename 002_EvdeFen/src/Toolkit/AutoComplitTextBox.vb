@@ -256,8 +256,11 @@ Partial Public Class AutoComplitTextBox : Inherits UserControl
     End Sub
 
     Private Sub txt_KeyUp(ByVal sender As Object, ByVal e As KeyEventArgs) Handles txt.KeyUp
-        ' The arrow keys move the selection in the list while focus stays in the text box.
-        If e.KeyCode = Keys.Up Then
+        ' The arrow keys move the selection in the list while focus stays in the text box, and
+        ' Enter takes the selected suggestion.
+        If e.KeyCode = Keys.Enter AndAlso dropDown.Visible Then
+            box_KeyDown(box, e)
+        ElseIf e.KeyCode = Keys.Up Then
             If box.SelectedIndex > 0 Then
                 box.SelectedIndex() -= 1
             End If
@@ -292,6 +295,8 @@ Partial Public Class AutoComplitTextBox : Inherits UserControl
                 ' Opens directly below the control; focus goes back to txt so typing can go on.
                 dropDown.Show(Me, New Point(0, Height))
                 txt.Focus()
+            Else
+                dropDown.Close()
             End If
         End If
     End Sub

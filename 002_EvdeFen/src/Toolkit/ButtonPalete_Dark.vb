@@ -23,14 +23,14 @@ Public Class ButtonPalete_Dark
                     Case Style.Dark : Return Color.FromArgb(183, 183, 183)
                     Case Else : Return SystemColors.Control
                 End Select
-            ' Unlike the corporate button, Pressed Or Focus and Pressed Or Hover are not listed
-            ' here, so they are logged and return red.
+            ' As in the corporate button, Pressed Or Focus and Pressed Or Hover take the disabled
+            ' grey.
             Case State.Normal Or State.Hover, _
                  State.Normal Or State.Hover Or State.Focus, _
                  State.Hover Or State.Pressed Or State.Focus
                 ' The hovered back colour tracks the shared BaseSelectedColor.
                 Return RgManager.GetBaseSelectedColor()
-            Case State.Disabled
+            Case State.Disabled, State.Pressed Or State.Focus, State.Pressed Or State.Hover
                 Return Color.LightGray
         End Select
         Console.WriteLine(String.Format("Button state: {0}", state.ToString()))
@@ -56,7 +56,7 @@ Public Class ButtonPalete_Dark
                  State.Normal Or State.Hover Or State.Focus, _
                  State.Hover Or State.Pressed Or State.Focus
                 Return RgManager.GetBorderSelectedColor()
-            Case State.Disabled : Return Color.Gray
+            Case State.Disabled, State.Pressed Or State.Focus, State.Pressed Or State.Hover : Return Color.Gray
         End Select
         Console.WriteLine(String.Format("Button state: {0}", state.ToString()))
         Return Color.Red

@@ -260,7 +260,7 @@ Public Class MenuRenderer
 			Case Enums.PaleteType.StandartColor, Enums.PaleteType.FormColor
 				Exit Select
 			Case Else
-				MyBase.OnRenderMenuItemBackground(e)
+				MyBase.OnRenderSeparator(e)
 				Exit Sub
 		End Select
 
@@ -286,7 +286,7 @@ Public Class MenuRenderer
 		Dim from As New Point(6, 2)
 		Dim [to] As New Point(e.ToolStrip.DisplayRectangle.Right - 10, 2)
 
-		Using p As New Pen(New SolidBrush(Color.FromArgb(40, Color.White)), 2)
+		Using p As New Pen(Color.FromArgb(40, Color.White), 2)
 			p.EndCap = LineCap.Round
 			p.StartCap = LineCap.Round
 			e.Graphics.DrawLine(p, from, [to])

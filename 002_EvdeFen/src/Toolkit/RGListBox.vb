@@ -40,6 +40,10 @@ Public Class RGListBox : Inherits ListBox
         AddHandler RgManager.GlobalPaleteChanged, AddressOf Me.SetRgStyle
     End Sub
 
+    Private Sub RGListBox_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+        RemoveHandler RgManager.GlobalPaleteChanged, AddressOf SetRgStyle
+    End Sub
+
     Private _borderColor As Color = Color.Gray
     Public Property BorderColor() As Color
         Get

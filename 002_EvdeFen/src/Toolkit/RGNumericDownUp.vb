@@ -40,6 +40,10 @@ Public Class RGNumericDownUp : Inherits NumericUpDown
         ' The shared palette event keeps the focus border colour in step with palette changes.
         AddHandler RgManager.GlobalPaleteChanged, AddressOf SetRgStyle
     End Sub
+
+    Private Sub RGNumericDownUp_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+        RemoveHandler RgManager.GlobalPaleteChanged, AddressOf SetRgStyle
+    End Sub
     Private Sub SetRgStyle(sender As Object, e As EventArgs)
         _focusBorderColor = RgManager.GetBorderSelectedColor()
         Invalidate()
@@ -112,11 +116,13 @@ Public Class RGNumericDownUp : Inherits NumericUpDown
         If upRectagle.Contains(e.Location) Then
             If flUp = False Then
                 flUp = True
+                flDown = False
                 Invalidate()
             End If
         ElseIf downRectagle.Contains(e.Location) Then
             If flDown = False Then
                 flDown = True
+                flUp = False
                 Invalidate()
             End If
         Else

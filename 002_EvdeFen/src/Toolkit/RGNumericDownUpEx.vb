@@ -89,7 +89,7 @@ Partial Public Class RGNumericDownUpEx : Inherits UserControl
             End If
             ' Skipping an unchanged value avoids writing the text again.
             If value = tx_value Then Return
-            ' fl_Value marks writes made here. txt_data_TabIndexChanged returns early while it is
+            ' fl_Value marks writes made here. txt_data_TextChanged returns early while it is
             ' set.
             fl_Value = True
             txt_data.Text = value
@@ -215,7 +215,7 @@ Partial Public Class RGNumericDownUpEx : Inherits UserControl
         txt_data.Focus()
     End Sub
 
-    Private Sub txt_data_TabIndexChanged(sender As Object, e As EventArgs) Handles txt_data.TabIndexChanged
+    Private Sub txt_data_TextChanged(sender As Object, e As EventArgs) Handles txt_data.TextChanged
         ' Parsed text is passed back through Value, so it is clamped to the limits.
         If fl_Value Then Return
         Dim tx As Integer

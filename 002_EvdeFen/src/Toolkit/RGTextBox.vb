@@ -86,6 +86,10 @@ Public Class RgTextBox : Inherits TextBox
 
     End Sub
 
+    Private Sub RgTextBox_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+        RemoveHandler RgManager.GlobalPaleteChanged, AddressOf SetRgStyle
+    End Sub
+
     ''' <summary>
     ''' Gets or sets the color of the control's border .
     ''' </summary>

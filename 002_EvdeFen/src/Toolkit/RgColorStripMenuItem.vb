@@ -39,6 +39,10 @@ Public Class RgColorStripMenuItem
 
 	End Sub
 
+	Private Sub RgColorStripMenuItem_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+		RemoveHandler RgManager.GlobalPaleteChanged, AddressOf SetRgStyle
+	End Sub
+
 	<Category("RG")>
 	<Description("Расстояние между элементами")>
 	Public Property Interval As Integer

@@ -90,7 +90,7 @@ Namespace Toolkit
                 Return combo.DropDownStyle
             End Get
             Set
-                If combo.DropDownStyle <> 0 Then
+                If Value <> ComboBoxStyle.Simple Then
                     combo.DropDownStyle = Value
                     textBox.Text = combo.Text
                 End If
@@ -242,6 +242,7 @@ Namespace Toolkit
         Protected Overrides Sub OnResize(ByVal e As EventArgs)
             ' The buffer has to match the new size. DrawMe only creates a bitmap when none exists,
             ' so a resize must replace it here before DrawMe runs.
+            If buffImg IsNot Nothing Then buffImg.Dispose()
             buffImg = New Bitmap(Width, Height)
             ' With the default 121x23 size the button is (106, 1, 14, 20), the 15 rightmost pixels
             ' minus the frame. The text area (2, 0, 103, 22) shrinks to (3, 1, 101, 20) after
@@ -513,8 +514,14 @@ Namespace Toolkit
                 combo.DroppedDown = Not combo.DroppedDown
             Else
                 combo.Select()
+                DrawMe()
                 Invalidate()
             End If
+        End Sub
+        Private Sub combo_LostFocus(ByVal sender As Object, ByVal e As EventArgs) Handles combo.LostFocus
+            ' The focus frame is drawn into the buffer, so it is redrawn when focus leaves.
+            DrawMe()
+            Invalidate()
         End Sub
         Private Sub combo_DropDown(sender As Object, e As EventArgs) Handles combo.DropDown
 

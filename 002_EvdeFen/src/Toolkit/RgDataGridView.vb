@@ -460,7 +460,7 @@ Public Class RgDataGridView
                 ' Numbers are skipped for the new-row placeholder and for rows with error text.
                 ' Numbers are RowIndex + 1, so the first row shows 1.
                 If row IsNot Nothing AndAlso Me._showNumberRow AndAlso e.RowIndex <> Me.NewRowIndex AndAlso (row.ErrorText Is Nothing OrElse row.ErrorText = "") Then
-                    e.PaintBackground(e.CellBounds, e.State = DataGridViewElementStates.Selected)
+                    e.PaintBackground(e.CellBounds, (e.State And DataGridViewElementStates.Selected) = DataGridViewElementStates.Selected)
                     Dim contentBounds As New Rectangle(e.CellBounds.Location, New Size(e.CellBounds.Width - 1, e.CellBounds.Height - 1))
                     contentBounds.Inflate(-2, 0)
                     '** - Pain Text Button
@@ -541,9 +541,11 @@ Public Class RgDataGridView
 
     ''' <summary>
     ''' During editing, mouse up gives focus back to the editing control. The base handler is
-    ''' skipped, so MouseUp is not raised to the host in that state.
+    ''' skipped, so MouseUp is not raised to the host in that state. A release ends the press, so
+    ''' its drag box is dropped.
     ''' </summary>
     Protected Overrides Sub OnMouseUp(e As MouseEventArgs)
+        dragBoxFromMouseDown = Rectangle.Empty
         If IsCurrentCellInEditMode Then
             If editControl IsNot Nothing Then
                 editControl.Focus()
@@ -609,7 +611,7 @@ Public Class RgDataGridView
         MyBase.OnPaint(e)
 
         ' -1 means no drop target is set, and then no outline is drawn.
-        If currentInputDropIndex > -1 AndAlso Not currentInputDropIndex > Rows.Count Then
+        If currentInputDropIndex > -1 AndAlso currentInputDropIndex < Rows.Count Then
             Dim rectBounds As Rectangle
 
             rectBounds = New Rectangle()

@@ -212,10 +212,10 @@ Public Class RgEditHeader
     ''' <summary>
     ''' Any state change on these buttons alters layout or images, so the buffer is rebuilt.
     ''' </summary>
-    Private Sub btn_Change(sender As Object, e As EventArgs) Handles btnEdit.EnabledChange, btnClose.EnabledChange,
-        btnEdit.VisibleChange, btnClose.VisibleChange,
-        btnEdit.TabChange, btnClose.TabChange,
-        btnEdit.ImageChange, btnClose.ImageChange
+    Private Sub btn_Change(sender As Object, e As EventArgs) Handles btnAdd.EnabledChange, btnEdit.EnabledChange, btnClose.EnabledChange,
+        btnAdd.VisibleChange, btnEdit.VisibleChange, btnClose.VisibleChange,
+        btnAdd.TabChange, btnEdit.TabChange, btnClose.TabChange,
+        btnAdd.ImageChange, btnEdit.ImageChange, btnClose.ImageChange
         NewBuffer()
     End Sub
 
@@ -230,7 +230,7 @@ Public Class RgEditHeader
         Invalidate()
     End Sub
     Protected Overrides Sub OnResize(ByVal e As EventArgs)
-        Redraw()
+        NewBuffer()
         MyBase.OnResize(e)
     End Sub
     Protected Overrides Sub OnFontChanged(e As EventArgs)
@@ -324,17 +324,17 @@ Public Class RgEditHeader
             With btns(ind)
                 If .Visible = False Then Continue For
                 Dim rectButton As Rectangle = rectSpecButtons(ind)
-                ' The negative delta shrinks every side by ButtonSize - ButtonImageSize. With 20
-                ' and 16 this gives a 12x12 image centred in the button.
-                rectButton.Inflate(ButtonImageSize - ButtonSize, ButtonImageSize - ButtonSize)
-                ' In ActiveOnly mode the hovered button draws ImageDisabled and the others draw
-                ' Image. Enabled is not consulted here and no highlight is filled.
+                ' The negative delta shrinks each side by half of ButtonSize - ButtonImageSize. With
+                ' 20 and 16 this gives a 16x16 image centred in the button.
+                rectButton.Inflate((ButtonImageSize - ButtonSize) \ 2, (ButtonImageSize - ButtonSize) \ 2)
+                ' In ActiveOnly mode the hovered button draws Image and the others draw
+                ' ImageDisabled. Enabled is not consulted here and no highlight is filled.
                 If ActiveOnly Then
                     ' Compared by value: activeRect is a copy of one of these entries, or empty
                     ' when nothing is hovered.
                     If rectSpecButtons(ind) = activeRect Then
-                        If .ImageDisabled IsNot Nothing Then gr.DrawImage(.ImageDisabled, rectButton)
-                    Else : If .Image IsNot Nothing Then gr.DrawImage(.Image, rectButton)
+                        If .Image IsNot Nothing Then gr.DrawImage(.Image, rectButton)
+                    Else : If .ImageDisabled IsNot Nothing Then gr.DrawImage(.ImageDisabled, rectButton)
                     End If
                 Else
                     If btns(ind).Enabled Then

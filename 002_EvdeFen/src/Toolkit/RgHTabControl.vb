@@ -28,6 +28,10 @@ Public Class RgHTabControl
         SetRgStyle(Nothing, Nothing)
     End Sub
 
+    Private Sub RgHTabControl_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+        RemoveHandler RgManager.GlobalPaleteChanged, AddressOf SetRgStyle
+    End Sub
+
     Dim _style As Style = Style.Base
     <Category("RD")>
     Public Property RG_Style As Style
@@ -115,6 +119,7 @@ Public Class RgHTabControl
         _sColor1 = RgManager.GetOtherSelectedColor
         _sColor2 = RgManager.GetBaseSelectedColor
         _isGradient = RgManager.GetGradientSelected
+        Invalidate()
     End Sub
 
     Protected Overrides Sub OnPaint(e As PaintEventArgs)

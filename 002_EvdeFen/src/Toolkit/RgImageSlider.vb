@@ -151,7 +151,8 @@ Public Class RgImageSlider
             Return _imageList
         End Get
         Set(value As List(Of Image))
-            _imageList.Clear()
+            ' The same list given back is a refresh, so its images are kept.
+            If value IsNot _imageList Then _imageList.Clear()
             _selectImageIndex = -1
             If Not value Is Nothing Then
                 ' The list is kept by reference, not copied. Later changes to it are not drawn
@@ -300,6 +301,7 @@ Public Class RgImageSlider
     ''' currentImageRect must have a positive size, since a Bitmap cannot be zero wide.
     ''' </summary>
     Private Sub CreateBaseImage()
+        If baseImage IsNot Nothing Then baseImage.Dispose()
         ' Before the first layout, or at a height under 8 px, the cell is empty and no strip can be
         ' built; the next height change builds it.
         If _imageList.Count = 0 OrElse currentImageRect.Width <= 0 OrElse currentImageRect.Height <= 0 Then
@@ -611,9 +613,11 @@ Public Class RgImageSlider
     End Sub
 
     ''' <summary>
-    ''' The paths and the strip bitmap belong to this control and are released here.
+    ''' The paths and the strip bitmap belong to this control and are released here, and the
+    ''' palette handler is removed.
     ''' </summary>
     Protected Overrides Sub Dispose(disposing As Boolean)
+        RemoveHandler RgManager.GlobalPaleteChanged, AddressOf SetRgStyle
         If Not btnLeftPath Is Nothing Then
             btnLeftPath.Dispose()
         End If

@@ -61,6 +61,10 @@ Public Class RgLabel
         SetRgStyle(Nothing, Nothing)
         AddHandler RgManager.GlobalPaleteChanged, AddressOf SetRgStyle
     End Sub
+
+    Private Sub RgLabel_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+        RemoveHandler RgManager.GlobalPaleteChanged, AddressOf SetRgStyle
+    End Sub
     Private Sub SetRgStyle(ByVal sender As Object, ByVal e As System.EventArgs)
         Invalidate()
     End Sub

@@ -56,6 +56,10 @@ Public Class RgLinkLabel
         SetRgStyle(Nothing, Nothing)
         AddHandler RgManager.GlobalPaleteChanged, AddressOf SetRgStyle
     End Sub
+
+    Private Sub RgLinkLabel_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+        RemoveHandler RgManager.GlobalPaleteChanged, AddressOf SetRgStyle
+    End Sub
     Private Sub SetRgStyle(ByVal sender As Object, ByVal e As System.EventArgs)
         Invalidate()
     End Sub

@@ -37,15 +37,20 @@ Public NotInheritable Class RgManager
     End Sub
 
     ''' <summary>
-    ''' Each constructed instance replaces the Shared icon fonts. Until one instance exists they are
-    ''' Nothing, and GetFont for "ionicons" or "FontAwesome" throws a NullReferenceException.
+    ''' Each constructed instance replaces the Shared icon fonts, which keep its collection alive
+    ''' past its Dispose. Until one instance exists they are Nothing, and GetFont for "ionicons" or
+    ''' "FontAwesome" throws a NullReferenceException.
     ''' </summary>
     Private Sub LoadPrivateFonts(ByVal fonts As IEnumerable(Of Byte()))
         For Each b In fonts
-            pfc.AddMemoryFont(Runtime.InteropServices.Marshal.UnsafeAddrOfPinnedArrayElement(b, 0), b.Length)
+            ' The array is pinned while the collection reads it.
+            Dim pinned = Runtime.InteropServices.GCHandle.Alloc(b, Runtime.InteropServices.GCHandleType.Pinned)
+            pfc.AddMemoryFont(pinned.AddrOfPinnedObject(), b.Length)
+            pinned.Free()
         Next
         font_ionicons = New Font(GetFontFamily("ionicons"), 16)
         font_awesome = New Font(GetFontFamily("FontAwesome"), 16)
+        fontsCollection = pfc
     End Sub
     ''' <summary>
     ''' Matching ignores case. Installed families come first in the union, so an installed font with
@@ -227,6 +232,7 @@ Public NotInheritable Class RgManager
 
     Private Shared font_ionicons As Font
     Private Shared font_awesome As Font
+    Private Shared fontsCollection As PrivateFontCollection
 
     Private Shared _currentPalette As IBasePalette = New Palete_RG()
     Private Shared _baseSelectedColor As Color = Color.Orange
@@ -244,7 +250,7 @@ Public NotInheritable Class RgManager
         ' throws.
         Try
             If disposing Then
-                pfc.Dispose()
+                If pfc IsNot fontsCollection Then pfc.Dispose()
                 ifc.Dispose()
 
                 If (Not components Is Nothing) Then

@@ -249,36 +249,38 @@ Namespace Toolkit
         ''' all three.
         ''' </summary>
         Public Sub SetSelection(type As RichBox.ButtonType)
-            Dim FS As FontStyle = SelectionFont.Style
+            ' A selection of several fonts has no SelectionFont; it takes the control's font.
+            Dim curFont As Font = If(SelectionFont, Font)
+            Dim FS As FontStyle = curFont.Style
             Select Case type
                 Case RichBox.ButtonType.Bold
-                    If SelectionFont.Bold = True Then
+                    If curFont.Bold = True Then
                         FS = FS And Not FontStyle.Bold
                     Else
                         FS = FS Or FontStyle.Bold
                     End If
-                    SelectionFont = New Font(SelectionFont, FS)
+                    SelectionFont = New Font(curFont, FS)
                 Case RichBox.ButtonType.Italic
-                    If SelectionFont.Italic = True Then
+                    If curFont.Italic = True Then
                         FS = FS And Not FontStyle.Italic
                     Else
                         FS = FS Or FontStyle.Italic
                     End If
-                    SelectionFont = New Font(SelectionFont, FS)
+                    SelectionFont = New Font(curFont, FS)
                 Case RichBox.ButtonType.Underline
-                    If SelectionFont.Underline = True Then
+                    If curFont.Underline = True Then
                         FS = FS And Not FontStyle.Underline
                     Else
                         FS = FS Or FontStyle.Underline
                     End If
-                    SelectionFont = New Font(SelectionFont, FS)
+                    SelectionFont = New Font(curFont, FS)
                 Case RichBox.ButtonType.Strikeout
-                    If SelectionFont.Strikeout = True Then
+                    If curFont.Strikeout = True Then
                         FS = FS And Not FontStyle.Strikeout
                     Else
                         FS = FS Or FontStyle.Strikeout
                     End If
-                    SelectionFont = New Font(SelectionFont, FS)
+                    SelectionFont = New Font(curFont, FS)
 
                 Case RichBox.ButtonType.HAlignmentLeft
                     SelectionAlignment = HorizontalAlignment.Left

@@ -259,6 +259,8 @@ Public Class RgTabHeader : Inherits UserControl
     ''' are the ones the mouse handlers hit-test, so clicks always match the last drawn frame.
     ''' </summary>
     Private Sub Redraw()
+        ' A collapsed control has no area to draw; the next resize draws it.
+        If Width <= 0 OrElse Height <= 0 Then Return
         buff = New Bitmap(Width, Height)
         Using gr As Graphics = Graphics.FromImage(buff)
             PaintBackground(gr)
@@ -454,7 +456,6 @@ Public Class RgTabHeader : Inherits UserControl
                 rectTabButton.X += TabPadding
                 rectTabButton.Width -= (TabPadding * 2)
                 If _tabButton.ButtonDelet Then rectTabButton.Width -= TAB_SPECBUTTON_WIDTH
-                If _tabButton.ButtonClose Then rectTabButton.Width -= TAB_SPECBUTTON_WIDTH
                 If _tabButton.ButtonClose Then rectTabButton.Width -= TAB_SPECBUTTON_WIDTH
 
 

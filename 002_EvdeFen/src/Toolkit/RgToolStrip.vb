@@ -42,6 +42,10 @@ Namespace Toolkit
             Me.Renderer = New ToolBarRenderer(Me, New ToolBarColorTable(Me))
         End Sub
 
+        Private Sub RgToolStrip_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+            RemoveHandler RgManager.GlobalPaleteChanged, AddressOf GlobalPaleteChanged
+        End Sub
+
         Private Sub GlobalPaleteChanged(ByVal sender As Object, ByVal e As EventArgs)
             Me.Invalidate()
         End Sub
@@ -183,12 +187,14 @@ Namespace Toolkit
                 Case Enums.PaleteType.Windows
 
                 Case Else
+                    ' Disabled items are drawn by the base renderer alone.
                     If Not e.Item.Enabled Then
                         MyBase.OnRenderItemText(e)
+                        Return
                     End If
                     Dim textColor = Color.Gray
 
-                    ' Selected outranks enabled state. Disabled, unselected items end up gray.
+                    ' Selected outranks the item's own colour.
                     If e.Item.Selected Then
                         textColor = RgManager.GetForeSelectedColor()
                     ElseIf e.Item.Enabled Then

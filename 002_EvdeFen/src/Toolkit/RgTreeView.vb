@@ -326,8 +326,11 @@ Namespace Toolkit
           Return True
 
         ElseIf Not toNode.Parent Is Nothing Then
+          ' Beside a leaf sibling of the former parent, nod goes just before that parent;
+          ' otherwise to the end of the leaf's group.
+          Dim position = If(toNode.Parent Is nod.Parent.Parent, index, toNode.Parent.Nodes.Count)
           nod.Remove()
-          toNode.Parent.Nodes.Insert(toNode.Parent.Nodes.Count, nod)
+          toNode.Parent.Nodes.Insert(position, nod)
           Return True
 
         Else
@@ -485,8 +488,8 @@ Namespace Toolkit
 
       Else
 
-        ' Up is disabled when the selected node's Name equals that of the first root node.
-        RaiseEvent ButtonUpEnabledChange(Me, New ButtonMoveEnabled_EventArgm(SelectedNode.Name <> Nodes(0).Name))
+        ' Up is disabled when the selected node is the first root node.
+        RaiseEvent ButtonUpEnabledChange(Me, New ButtonMoveEnabled_EventArgm(SelectedNode IsNot Nodes(0)))
         RaiseEvent ButtonDownEnabledChange(Me, New ButtonMoveEnabled_EventArgm(SelectedNode.NextVisibleNode IsNot Nothing))
 
       End If
@@ -544,9 +547,9 @@ Namespace Toolkit
 
       If draggedNode IsNot Nothing Then
         ' Dropping is refused when the hovered node's Name occurs among the dragged node's
-        ' descendants, so a node cannot be put under its own child. The hovered node is selected
-        ' as visual feedback.
-        If hoveringNode IsNot Nothing AndAlso draggedNode IsNot Nothing AndAlso (draggedNode.Nodes.Find(hoveringNode.Name, True).Count = 0) Then
+        ' descendants, so a node cannot be put under its own child; an empty Name is not searched.
+        ' The hovered node is selected as visual feedback.
+        If hoveringNode IsNot Nothing AndAlso draggedNode IsNot Nothing AndAlso (hoveringNode.Name = "" OrElse draggedNode.Nodes.Find(hoveringNode.Name, True).Count = 0) Then
           drgevent.Effect = DragDropEffects.Move
           hoveringNode.TreeView.SelectedNode = hoveringNode
         ElseIf hoveringNode Is Nothing Then

@@ -36,6 +36,10 @@ Public Class Rg_CheckBox
         AddHandler RgManager.GlobalPaleteChanged, AddressOf SetRgStyle
     End Sub
 
+    Private Sub Rg_CheckBox_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+        RemoveHandler RgManager.GlobalPaleteChanged, AddressOf SetRgStyle
+    End Sub
+
     <Category("RG")>
     Public Property BorderColor As Color
         Get
@@ -184,8 +188,8 @@ Public Class Rg_CheckBox
     ''' Checked.
     ''' </summary>
     Protected Overrides Sub OnClick(e As EventArgs)
+        ' The Checked setter raises CheckedChange.
         Checked = Not [Checked]
-        RaiseEvent CheckedChange(Me, New EventArgs())
         MyBase.OnClick(e)
     End Sub
 
@@ -268,7 +272,7 @@ Public Class Rg_CheckBox
                                 ' and (x+11, y+3).
                                 gr.DrawPath(p, subpath)
                             Else
-                                b.Color = checkColor
+                                b.Color = p.Color
                                 gr.FillPath(b, subpath)
                             End If
                         End Using

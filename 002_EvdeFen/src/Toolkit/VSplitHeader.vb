@@ -80,7 +80,7 @@ Public Class VSplitHeader
             If _TextIndent = value Then Return
             _TextIndent = value
 
-            Invalidate()
+            CreateBuffer()
         End Set
     End Property
 
@@ -295,7 +295,7 @@ Public Class VSplitHeader
             If _ShowShadowButton <> value Then
                 Me._ShowShadowButton = value
 
-                If ShowButton AndAlso ShowShadowButton Then
+                If ShowButton Then
                     CreateBuffer()
                 End If
             End If
@@ -412,6 +412,7 @@ Public Class VSplitHeader
                 Exit Sub
             End If
 
+            If buffer IsNot Nothing Then buffer.Dispose()
             buffer = New Bitmap(Me.Width, Me.Height)
 
 
