@@ -30,12 +30,12 @@ Public Class RG_EditControl_DGW
                 ' vbNewLine is CR+LF. Down stays inside only if a line break follows the selection
                 ' end.
                 If Me.Text.IndexOf(Constants.vbNewLine, selectionEnd) <> -1 Then Return True
-            ' Up stays inside whenever the selection end is at or past the first line break. For
-            ' example, in "ab", CR, LF, "cd" the caret at 3 is at least 2, so the key is kept.
+            ' Up stays inside whenever the selection end is past the first line break. For
+            ' example, in "ab", CR, LF, "cd" the caret at 3 is past 2, so the key is kept.
             Case Keys.Up
                 'If the cursor is not in the first line, stay inside the textbox.
                 If Me.Text.IndexOf(Constants.vbNewLine) >= 0 AndAlso
-                    Me.SelectionStart + Me.SelectionLength >= Me.Text.IndexOf(Constants.vbNewLine) Then
+                    Me.SelectionStart + Me.SelectionLength > Me.Text.IndexOf(Constants.vbNewLine) Then
                     Return True
                 End If
             ' Home and End are kept unless the whole text is selected.

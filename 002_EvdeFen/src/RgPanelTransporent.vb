@@ -53,6 +53,7 @@ Public Class RgPanelTransporent
     Private Sub CreateBackgroundImage()
         ' A zero width or height makes the Bitmap constructor throw, so an empty panel keeps no
         ' snapshot and paints its background.
+        If bImg IsNot Nothing Then bImg.Dispose()
         If Width <= 0 OrElse Height <= 0 Then bImg = Nothing : Return
         bImg = New Bitmap(Width, Height)
         ' Without a parent the bitmap stays blank, so the panel shows transparent pixels.

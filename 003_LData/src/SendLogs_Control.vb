@@ -10,8 +10,8 @@ Public Class SendLogs_Control
         InitializeComponent()
         path = GetLogsPath()
 
-        ' Counts every file in the folder, while sending deletes only *.log files.
-        lbl_count.Text = Directory.GetFiles(path).Length
+        ' Counts the *.log files, the ones that sending deletes.
+        lbl_count.Text = Directory.GetFiles(path, "*.log").Length
         lbl_version.Text = My.Application.Info.Version.ToString
 
     End Sub

@@ -383,10 +383,9 @@ Public Class RGImageButton
                 Catch ex As Exception
                     _glifCharUTF8 = ""
                 End Try
-
-                DrawMe()
-                Invalidate()
             End If
+            DrawMe()
+            Invalidate()
 
         End Set
     End Property

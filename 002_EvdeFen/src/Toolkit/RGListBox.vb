@@ -98,6 +98,17 @@ Public Class RGListBox : Inherits ListBox
         RedrawWindow(Me.Handle, IntPtr.Zero, IntPtr.Zero, RDW_INVALIDATE Or RDW_FRAME Or RDW_IUPDATENOW)
     End Sub
 
+    Protected Overrides Sub OnGotFocus(e As EventArgs)
+        MyBase.OnGotFocus(e)
+        ' The frame takes the focus border colour, so it is repainted.
+        RedrawWindow(Me.Handle, IntPtr.Zero, IntPtr.Zero, RDW_INVALIDATE Or RDW_FRAME Or RDW_IUPDATENOW)
+    End Sub
+
+    Protected Overrides Sub OnLostFocus(e As EventArgs)
+        MyBase.OnLostFocus(e)
+        RedrawWindow(Me.Handle, IntPtr.Zero, IntPtr.Zero, RDW_INVALIDATE Or RDW_FRAME Or RDW_IUPDATENOW)
+    End Sub
+
     ''' <summary>
     ''' Lets the base paint the non-client frame first, then draws a one-pixel rectangle over its
     ''' outermost edge. It uses the border colour, or the focus border colour while the list is

@@ -63,7 +63,7 @@ Public Class RGSplitContainer
             Return
         End If
         MyBase.OnPaint(e)
-        If Panel1Collapsed OrElse Panel1Collapsed Then Return
+        If Panel1Collapsed OrElse Panel2Collapsed Then Return
         Dim useColor As Color = _backColor
         ' An empty RG_BackColor falls back to the palette's panel back color for the current
         ' style, always in the Normal state.

@@ -159,8 +159,8 @@ Public Class RgTextBox : Inherits TextBox
         ' &HF is WM_PAINT. The italic grey placeholder is drawn after the default painting, only
         ' when unfocused, with empty text and a non-empty placeholder.
         If m.Msg = &HF AndAlso Not Focused AndAlso String.IsNullOrEmpty(Text) AndAlso Not String.IsNullOrEmpty(Placeholder) Then
-            Using g As Graphics = CreateGraphics()
-                TextRenderer.DrawText(g, Placeholder, New Font(Font, FontStyle.Italic), ClientRectangle, SystemColors.GrayText, BackColor, TextFormatFlags.[Default])
+            Using g As Graphics = CreateGraphics(), italic As New Font(Font, FontStyle.Italic)
+                TextRenderer.DrawText(g, Placeholder, italic, ClientRectangle, SystemColors.GrayText, BackColor, TextFormatFlags.[Default])
             End Using
         End If
     End Sub

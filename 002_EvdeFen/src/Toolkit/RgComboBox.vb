@@ -242,8 +242,9 @@ Namespace Toolkit
         Protected Overrides Sub OnResize(ByVal e As EventArgs)
             ' The buffer has to match the new size. DrawMe only creates a bitmap when none exists,
             ' so a resize must replace it here before DrawMe runs.
-            If buffImg IsNot Nothing Then buffImg.Dispose()
+            Dim oldBuffImg = buffImg
             buffImg = New Bitmap(Width, Height)
+            If oldBuffImg IsNot Nothing Then oldBuffImg.Dispose()
             ' With the default 121x23 size the button is (106, 1, 14, 20), the 15 rightmost pixels
             ' minus the frame. The text area (2, 0, 103, 22) shrinks to (3, 1, 101, 20) after
             ' Inflate.

@@ -129,7 +129,9 @@ Namespace Toolkit
                                 End If
                             Next
                         Next
+                        Dim oldImage = [Image]
                         [Image] = newbmp
+                        If oldImage IsNot Nothing Then oldImage.Dispose()
                     End Using
 
                 End If

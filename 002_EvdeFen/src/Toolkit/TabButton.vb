@@ -183,6 +183,11 @@ Namespace Toolkit
                 AddHandler item.AddNew, AddressOf TabChange
                 AddHandler item.TabChange, AddressOf TabChange
             End If
+            ' The outgoing tab is detached unless it stays in the list at another index.
+            If Me.Item(index) IsNot item AndAlso Me.Items.Where(Function(x) x Is Me.Item(index)).Count = 1 Then
+                RemoveHandler Me.Item(index).AddNew, AddressOf TabChange
+                RemoveHandler Me.Item(index).TabChange, AddressOf TabChange
+            End If
             MyBase.SetItem(index, item)
             RaiseEvent ListChange(Me, New EventArgs)
         End Sub
@@ -200,8 +205,11 @@ Namespace Toolkit
         Protected Overrides Sub RemoveItem(index As Integer)
             ' The handlers must be detached before the base removal, while Item(index) still
             ' refers to the outgoing tab.
-            RemoveHandler Me.Item(index).AddNew, AddressOf TabChange
-            RemoveHandler Me.Item(index).TabChange, AddressOf TabChange
+            ' A tab that is in the list twice keeps its handlers for the other occurrence.
+            If Me.Items.Where(Function(x) x Is Me.Item(index)).Count = 1 Then
+                RemoveHandler Me.Item(index).AddNew, AddressOf TabChange
+                RemoveHandler Me.Item(index).TabChange, AddressOf TabChange
+            End If
             MyBase.RemoveItem(index)
             RaiseEvent ListChange(Me, New EventArgs)
         End Sub
