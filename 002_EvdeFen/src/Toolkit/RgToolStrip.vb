@@ -42,8 +42,13 @@ Namespace Toolkit
             Me.Renderer = New ToolBarRenderer(Me, New ToolBarColorTable(Me))
         End Sub
 
-        Private Sub RgToolStrip_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+        ''' <summary>
+        ''' The handler is removed here, not on Disposed: Mono's strip drops its event handlers
+        ''' before it raises Disposed.
+        ''' </summary>
+        Protected Overrides Sub Dispose(disposing As Boolean)
             RemoveHandler RgManager.GlobalPaleteChanged, AddressOf GlobalPaleteChanged
+            MyBase.Dispose(disposing)
         End Sub
 
         Private Sub GlobalPaleteChanged(ByVal sender As Object, ByVal e As EventArgs)
