@@ -76,6 +76,16 @@ Public Module Dialogs
     End Function
 
     ''' <summary>
+    ''' The control put on the form, and the form shown.
+    ''' </summary>
+    Public Function Shown(Of T As Control)(form As Form, control As T) As T
+        form.Controls.Add(control)
+        form.Show()
+        Application.DoEvents()
+        Return control
+    End Function
+
+    ''' <summary>
     ''' A click on a control as the mouse gives it.
     ''' </summary>
     Public Sub ClickOn(control As Control)

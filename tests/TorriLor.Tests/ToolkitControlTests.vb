@@ -8,13 +8,6 @@ Imports EvdeFen.Toolkit
 ''' The toolkit's controls with rules of their own, each on a shown form as the example holds it.
 ''' </summary>
 Public Class ToolkitControlTests
-    Private Shared Function Shown(Of T As Control)(form As Form, control As T) As T
-        form.Controls.Add(control)
-        form.Show()
-        Application.DoEvents()
-        Return control
-    End Function
-
     <Fact>
     Public Sub NumericTextBoxAcceptsDigitsAndOneSeparator()
         Using form As New Form()

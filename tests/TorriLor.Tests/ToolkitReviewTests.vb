@@ -8,13 +8,6 @@ Imports EvdeFen.Toolkit
 ''' The toolkit's rules that its controls' callers rest on: input, trees, grid, tabs and palettes.
 ''' </summary>
 Public Class ToolkitReviewTests
-    Private Shared Function Shown(Of T As Control)(form As Form, control As T) As T
-        form.Controls.Add(control)
-        form.Show()
-        Application.DoEvents()
-        Return control
-    End Function
-
     Private Shared Function Field(target As Object, name As String) As Object
         Return target.GetType().GetField(name, BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(target)
     End Function

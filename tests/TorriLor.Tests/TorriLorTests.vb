@@ -56,11 +56,15 @@ Public Class TorriLorTests
         Using dlg As New EditReport_Dlg(report)
             dlg.Show()
             Dim files = CType(dlg.GetType().GetField("_ofd_images", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(dlg), OpenFileDialog)
-            files.FileName = PictureFile(Color.Red)
-            ' The replace question is answered Yes; the file dialog opens the file set above.
+            ' The picture sits alone in its folder, so the file dialog's thumbnails are soon made.
+            files.FileName = IO.Path.Combine(Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString("N"))).FullName, "car.png")
+            File.Move(PictureFile(Color.Red), files.FileName)
+            ' The replace question is answered Yes; the file dialog opens the file set above once
+            ' it has settled (Mono's dialog waits on its thumbnail thread when closed before that).
             AnswerDialogs(Sub() ClickOn(Find(Of Control)(Find(Of ImageControl)(dlg, "img_auto"), "btn_add")),
                 Function(f)
                     If f.GetType().Name = "MessageBoxForm" Then Return DialogResult.Yes
+                    Pump()
                     f.Controls.OfType(Of Button)().First(Function(b) b.Text.Contains("Open")).PerformClick()
                     Return DialogResult.None
                 End Function)
