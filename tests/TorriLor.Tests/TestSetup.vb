@@ -2,9 +2,8 @@
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
-''' The Shared icon fonts stand on the font collection of the last RgManager made, and fall with it
-''' when it is disposed or collected. The program keeps one, its main window's, for its whole life;
-''' so do the tests: these are made once, kept to the end of the run and never disposed.
+''' The program keeps one RgManager, its main window's, for its whole life; so do the tests: these
+''' are made once, kept to the end of the run and never disposed.
 ''' </summary>
 Public Module Program
     Public ReadOnly Manager As New EvdeFen.Toolkit.RgManager()
