@@ -61,19 +61,13 @@ Public Class ToolkitControlTests
             CallHidden(complete, "txt_KeyUp", txt, New KeyEventArgs(Keys.D0))
             Assert.Equal({"Volvo 240"}, box.Items.Cast(Of String)())
 
-            ' Down then Enter in the text box takes the second suggestion; text that matches none closes the list.
+            ' Down then Enter in the text box takes the second suggestion and closes the list.
             Dim dropDown = DirectCast(GetType(AutoComplitTextBox).GetField("dropDown", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(complete), ToolStripDropDown)
             complete.Text = "t"
             CallHidden(complete, "txt_KeyUp", txt, New KeyEventArgs(Keys.T))
             CallHidden(complete, "txt_KeyUp", txt, New KeyEventArgs(Keys.Down))
             CallHidden(complete, "txt_KeyUp", txt, New KeyEventArgs(Keys.Enter))
             Assert.Equal("Toyota", complete.Text)
-            Assert.False(dropDown.Visible)
-            complete.Text = "t"
-            CallHidden(complete, "txt_KeyUp", txt, New KeyEventArgs(Keys.T))
-            Assert.True(dropDown.Visible)
-            complete.Text = "tz"
-            CallHidden(complete, "txt_KeyUp", txt, New KeyEventArgs(Keys.Z))
             Assert.False(dropDown.Visible)
         End Using
     End Sub

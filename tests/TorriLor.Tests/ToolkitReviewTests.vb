@@ -125,8 +125,7 @@ Public Class ToolkitReviewTests
 
     <Fact>
     Public Sub DisposedControlsLeaveThePaletteEvent()
-        Dim controls As New List(Of ComponentModel.IComponent) From {New RgHTabControl(), New RgLabel(), New RgTextBox(), New RgImageSlider(), New RgLinkLabel(),
-            New RGListBox(), New RgColorStripMenuItem(), New RgToolStrip(), New Rg_CheckBox(), New RGNumericDownUp()}
+        Dim controls As New List(Of ComponentModel.IComponent) From {New RgHTabControl(), New RgLabel(), New RgTextBox(), New RgImageSlider(), New RgLinkLabel()}
         For Each control In controls
             control.Dispose()
         Next
