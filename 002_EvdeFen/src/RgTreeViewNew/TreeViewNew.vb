@@ -318,7 +318,7 @@ Public Class TreeViewNew
                 End If
             Next
 
-            If value IsNot Nothing AndAlso value("parentId") > 0 Then
+            If value("parentId") > 0 Then
                 Dim roots = _tableNodes.Select("id=" & value("parentId"))
                 While roots.Count <> 0
                     roots(0)("expand") = True

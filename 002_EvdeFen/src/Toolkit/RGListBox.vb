@@ -98,14 +98,8 @@ Public Class RGListBox : Inherits ListBox
         RedrawWindow(Me.Handle, IntPtr.Zero, IntPtr.Zero, RDW_INVALIDATE Or RDW_FRAME Or RDW_IUPDATENOW)
     End Sub
 
-    Protected Overrides Sub OnGotFocus(e As EventArgs)
-        MyBase.OnGotFocus(e)
+    Private Sub RGListBox_FocusChanged(sender As Object, e As EventArgs) Handles Me.GotFocus, Me.LostFocus
         ' The frame takes the focus border colour, so it is repainted.
-        RedrawWindow(Me.Handle, IntPtr.Zero, IntPtr.Zero, RDW_INVALIDATE Or RDW_FRAME Or RDW_IUPDATENOW)
-    End Sub
-
-    Protected Overrides Sub OnLostFocus(e As EventArgs)
-        MyBase.OnLostFocus(e)
         RedrawWindow(Me.Handle, IntPtr.Zero, IntPtr.Zero, RDW_INVALIDATE Or RDW_FRAME Or RDW_IUPDATENOW)
     End Sub
 
