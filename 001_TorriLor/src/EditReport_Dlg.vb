@@ -220,8 +220,7 @@ Public Class EditReport_Dlg
             Dim model = txt_model.Text.Trim
             If model.Count = 0 Then Throw New ArgumentException("Не указана модель автомобиля")
 
-            ' Nothing for an Integer is 0.
-            Dim year As Integer = Nothing
+            Dim year As Integer
             If Not Integer.TryParse(txt_year.Text, year) Then Throw New ArgumentException("Не удалось разобрать год автомобиля")
             ' Accepted years run from 1970 to the current year inclusive.
             If year < 1970 Then Throw New ArgumentException("Год выпуска уж больно старый")
@@ -240,7 +239,6 @@ Public Class EditReport_Dlg
             If img_auto.Picture Is Nothing AndAlso mReport.PicturePath IsNot Nothing Then
                 'изображение удалили. Удаляем изображение
                 If mReport.PicturePath IsNot Nothing Then IO.File.Delete(mReport.PicturePath)
-                mReport.PicturePath = 0
                 mReport.PicturePath = Nothing
                 mReport.PhotoChange = True
 
@@ -312,7 +310,7 @@ Public Class EditReport_Dlg
 
         Catch ex As Exception
             ' Validation errors and file errors both end here with a message and False.
-            Microsoft.VisualBasic.MsgBox(ex.Message, MsgBoxStyle.Exclamation)
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation)
             Return False
         End Try
 

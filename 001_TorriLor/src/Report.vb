@@ -62,7 +62,7 @@ Public Class Report
                 Dim iconRect As Rectangle = New Rectangle(rect.X + iconSize, rect.Y + rect.Height / 2 - iconSize / 2, iconSize, iconSize)
                 Dim locationText As Point
                 Dim sizeTextModel As SizeF
-                Dim fontBrand As String
+                Dim fontName As String
                 Using path As GraphicsPath = RoundedRectangleHelper.CreateRoundedRectanglePath(iconRect, 2)
                     brush.Color = Color.FromArgb(100, Color.LightGray)
                     e.Graphics.FillPath(brush, path)
@@ -70,12 +70,10 @@ Public Class Report
 
                     ' The green tick appears only on a normal draw of an unchanged record. It
                     ' is grown to 20 px and raised 2 px so it overhangs the box.
-                    If (Not isUpdate) Then
-                        If (Not IsChange) Then
-                            iconRect.Inflate(2, 2)
-                            iconRect.Offset(0, -2)
-                            e.Graphics.DrawImage(My.Resources.check_green_32, iconRect)
-                        End If
+                    If Not isUpdate AndAlso Not IsChange Then
+                        iconRect.Inflate(2, 2)
+                        iconRect.Offset(0, -2)
+                        e.Graphics.DrawImage(My.Resources.check_green_32, iconRect)
                     End If
                 End Using
 
@@ -129,15 +127,14 @@ Public Class Report
                 End If
 
                 locationText = rect.Location
-                fontBrand = "Segoe UI"
-                Using font = New Font(fontBrand, 11)
+                fontName = "Segoe UI"
+                Using font = New Font(fontName, 11)
                     brush.Color = Color.Black
                     Dim textM = ModelCaption
                     sizeTextModel = e.Graphics.MeasureString(textM, font)
                     e.Graphics.DrawString(textM, font, brush, locationText)
                     locationText.X = locationText.X + sizeTextModel.Width + 4
-                    Dim textY = $"({Year})"
-                    e.Graphics.DrawString(textY, font, brush, locationText)
+                    e.Graphics.DrawString($"({Year})", font, brush, locationText)
                 End Using
 
                 ' The comment area starts just under the model line and fills the rest of the
@@ -147,13 +144,11 @@ Public Class Report
 
                 brush.Color = Color.Gray
 
-                Using font = New Font(fontBrand, 9, FontStyle.Italic)
-                    Dim stringFormat As StringFormat = New StringFormat()
-                    stringFormat.Alignment = StringAlignment.Near
-                    stringFormat.LineAlignment = StringAlignment.Near
-                    stringFormat.Trimming = StringTrimming.EllipsisCharacter
-
-                    Using format As StringFormat = stringFormat
+                Using font = New Font(fontName, 9, FontStyle.Italic)
+                    Using format As New StringFormat()
+                        format.Alignment = StringAlignment.Near
+                        format.LineAlignment = StringAlignment.Near
+                        format.Trimming = StringTrimming.EllipsisCharacter
                         e.Graphics.DrawString(Comment, font, brush, rect, format)
                     End Using
                 End Using
