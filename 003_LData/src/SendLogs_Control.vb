@@ -42,8 +42,7 @@ Public Class SendLogs_Control
             ' nothing changes and no message is shown.
             If manager.SendErrorReport(item) Then
 
-                Dim files = Directory.GetFiles(path, "*.log")
-                For Each file In files
+                For Each file In Directory.GetFiles(path, "*.log")
                     My.Computer.FileSystem.DeleteFile(file)
                 Next
                 lbl_count.Text = 0
