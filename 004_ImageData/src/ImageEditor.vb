@@ -98,7 +98,6 @@ Public Class ImageEditor
     ''' gives 2.14, which is stored as 2.
     ''' </summary>
     Private Sub ImageEditor_MouseWheel(sender As Object, e As MouseEventArgs) Handles pn_image.MouseWheel
-        Dim currentZoom As Double = Me.Zoom
         If e.Delta > 0 Then
             _zoom *= 1.1
         Else
@@ -317,21 +316,21 @@ Public Class ImageEditor
             Select Case tool.ToolType
                 Case Enums.ToolType.rectangle
                     If tool.Points.Count > 0 AndAlso tool.Points.Count <= 2 Then
-                        Dim Points As Rectangle = Nothing
+                        Dim rect As Rectangle = Nothing
                         If tool.Points.Count = 1 Then
                             ' With one point, the rectangle stretches from that point, zoomed, to
                             ' the cursor. Min/Abs keep the width positive when dragging up or
                             ' left. Example: point (100,50) at zoom 2 is (200,100); with the
                             ' cursor at (150,180) this gives x 150, y 100, w 50, h 80.
-                            Points = New Rectangle(Math.Min(tool.Points(0).X * Zoom, position.X), Math.Min(tool.Points(0).Y * Zoom, position.Y), Math.Abs(tool.Points(0).X * Zoom - position.X), Math.Abs(tool.Points(0).Y * Zoom - position.Y))
+                            rect = New Rectangle(Math.Min(tool.Points(0).X * Zoom, position.X), Math.Min(tool.Points(0).Y * Zoom, position.Y), Math.Abs(tool.Points(0).X * Zoom - position.X), Math.Abs(tool.Points(0).Y * Zoom - position.Y))
                         ElseIf tool.Points.Count = 2 Then
-                            Points = New Rectangle(Math.Min(tool.Points(0).X * Zoom, tool.Points(1).X * Zoom), Math.Min(tool.Points(0).Y * Zoom, tool.Points(1).Y * Zoom), Math.Abs(tool.Points(0).X * Zoom - tool.Points(1).X * Zoom), Math.Abs(tool.Points(0).Y * Zoom - tool.Points(1).Y * Zoom))
+                            rect = New Rectangle(Math.Min(tool.Points(0).X * Zoom, tool.Points(1).X * Zoom), Math.Min(tool.Points(0).Y * Zoom, tool.Points(1).Y * Zoom), Math.Abs(tool.Points(0).X * Zoom - tool.Points(1).X * Zoom), Math.Abs(tool.Points(0).Y * Zoom - tool.Points(1).Y * Zoom))
                         End If
-                        gr.DrawRectangle(DrawPen, Points)
+                        gr.DrawRectangle(DrawPen, rect)
                         DrawPen.Color = Color.FromArgb(237, 85, 100)
                         DrawPen.DashStyle = Drawing2D.DashStyle.Dash
                         DrawPen.Width -= 2
-                        gr.DrawRectangle(DrawPen, Points)
+                        gr.DrawRectangle(DrawPen, rect)
                     ElseIf tool.Points.Count = 4 Then
                         Dim arrPoint(3) As Point
                         For i As Integer = 0 To 4 - 1
@@ -624,9 +623,8 @@ Public Class ImageEditor
         Dim tool As New Tool(Enums.ToolsCaption.rotate)
         ' The copy is stored before rotating and becomes the image that Undo restores.
         tool.HistoryImage = mPicture.Clone
-        Dim NewTool = tool
         mPicture = GetRotateImage(mPicture)
-        SetAction(NewTool)
+        SetAction(tool)
         UpdateImageDisplay()
     End Sub
 
