@@ -110,7 +110,7 @@ Partial Public Class Lines_Graphis
         End Set
     End Property
 
-    Private _colorGraphLine As Color = Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(172, Byte), Integer), CType(CType(89, Byte), Integer))
+    Private _colorGraphLine As Color = Color.FromArgb(248, 172, 89)
     <Description("Цвет линии графика")>
     Public Property ColorGraphLine() As Color
         Get
@@ -180,7 +180,7 @@ Partial Public Class Lines_Graphis
                                          .LineAlignment = StringAlignment.Center}
 
         ' Stays zero when values are hidden, so the later size sums add nothing.
-        Dim RectValuesSize As New SizeF : RectValuesSize = Nothing
+        Dim RectValuesSize As New SizeF
         If mShowValues Then
             ' The label column is sized from the formatted max plus a 6 px margin. Other labels
             ' are not measured.
@@ -234,7 +234,7 @@ Partial Public Class Lines_Graphis
                                 ' row.
                                 Dim Interval As Integer = r.Height / Count_Vis
                                 Dim Step_V As Double = (max - min) / Count_Vis
-                                Dim LastVal As Double = Nothing
+                                Dim LastVal As Double
 
                                 Dim ValuRect As New Rectangle(rect_val.X, rect_val.Y, rect_val.Width, RectValuesSize.Height)
                                 For f As Integer = 0 To Count_Vis - 1
@@ -294,10 +294,10 @@ Partial Public Class Lines_Graphis
 
             'Рисуем линию тренда
             If mShowTrend AndAlso PointCoord.Count > 1 Then
-                Dim sumX2 As Double : sumX2 = Nothing
-                Dim sumX As Double : sumX = Nothing
-                Dim sumXY As Double : sumXY = Nothing
-                Dim sumY As Double : sumY = Nothing
+                Dim sumX2 As Double
+                Dim sumX As Double
+                Dim sumXY As Double
+                Dim sumY As Double
                 Dim s As Double
                 For i As Integer = 0 To PointCoord.Count - 1
                     sumX2 += PointCoord(i).X ^ 2
@@ -340,8 +340,8 @@ Partial Public Class Lines_Graphis
                     Dim StrCorners_Grad As String = FormatNumber(Math.Atan(a.Value) * (180 / Math.PI) * -1, 1, TriState.True, TriState.UseDefault, TriState.True)
                     Dim FontCorners As New Font(Me.Font.FontFamily, 12, FontStyle.Bold)
                     Dim Size_Rect As Size = e.Graphics.MeasureString(StrCorners_Grad, FontCorners).ToSize
-                    Size_Rect.Width = CInt(Size_Rect.Width + 6)
-                    Size_Rect.Height = CInt(Size_Rect.Height + 6)
+                    Size_Rect.Width += 6
+                    Size_Rect.Height += 6
                     sf.Alignment = StringAlignment.Center
                     Dim Corners_Rect As New Rectangle(r.X + 6, r.Y + 6, Size_Rect.Width, Size_Rect.Height)
                     Dim pPath As Drawing2D.GraphicsPath = DrawRoundRect(e.Graphics, Corners_Rect, 4)
@@ -385,7 +385,7 @@ Partial Public Class Lines_Graphis
     End Function
 
     Private Function GetColorTrendLabel(ByVal angle As Double) As Color
-        angle = -57.29577951308232 * angle
+        angle = -180 / Math.PI * angle
         Return GetColorFromTrendAngle(angle)
     End Function
 
@@ -407,7 +407,7 @@ Partial Public Class Lines_Graphis
     End Function
 
     Private Function GetColorTrend(ByVal angle As Double) As Color
-        angle = 57.29577951308232 * angle
+        angle = 180 / Math.PI * angle
 
         If angle = 0 Then Return Color.MediumPurple
         If angle < 0 Then Return Color.Lime
