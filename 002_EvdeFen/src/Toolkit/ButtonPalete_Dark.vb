@@ -1,5 +1,5 @@
 Imports EvdeFen.Toolkit
-Imports EvdeFen.Toolkit.Enums
+Imports EvdeFen.Enums
 
 Namespace Toolkit
 ''' <summary>

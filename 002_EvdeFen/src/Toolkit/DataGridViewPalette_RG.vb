@@ -1,4 +1,4 @@
-Imports EvdeFen.Toolkit.Enums
+Imports EvdeFen.Enums
 Imports EvdeFen.Toolkit
 
 Namespace Toolkit

@@ -1,5 +1,5 @@
 Imports System.ComponentModel, System.Drawing, System.Drawing.Drawing2D, System.Windows.Forms
-Imports EvdeFen.Toolkit.Enums
+Imports EvdeFen.Enums
 
 
 Namespace Toolkit
