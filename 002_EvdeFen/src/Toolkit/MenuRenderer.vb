@@ -221,7 +221,6 @@ Public Class MenuRenderer
 				Exit Sub
 		End Select
 
-		Dim rect As New Rectangle(0, 0, 28, e.AffectedBounds.Height)
 		Dim mRect As New Rectangle(0, 0, 2, e.AffectedBounds.Height)
 		Dim mColor As Color
 
@@ -234,8 +233,8 @@ Public Class MenuRenderer
 		mColor = rgMenu.basePalette.MenuStripPalette.GetBackColor(rgMenu.Style, Enums.State.Normal)
 		mRect.X = e.AffectedBounds.Right - 2
 
-		Using b5 As New SolidBrush(mColor)
-			e.Graphics.FillRectangle(b5, mRect)
+		Using b As New SolidBrush(mColor)
+			e.Graphics.FillRectangle(b, mRect)
 		End Using
 
 		mColor = rgMenu.basePalette.MenuStripPalette.GetBorderColor(rgMenu.Style, Enums.State.Pressed)
@@ -248,8 +247,8 @@ Public Class MenuRenderer
 		mRect = e.ConnectedArea
 		mColor = rgMenu.basePalette.MenuStripPalette.GetBackColor(rgMenu.Style, Enums.State.Active)
 
-		Using b6 As New SolidBrush(mColor)
-			e.Graphics.FillRectangle(b6, mRect)
+		Using b As New SolidBrush(mColor)
+			e.Graphics.FillRectangle(b, mRect)
 		End Using
 	End Sub
 
@@ -277,8 +276,8 @@ Public Class MenuRenderer
 
 		Dim back As Color = rgMenu.basePalette.MenuStripPalette.GetBackColor(rgMenu.Style, Enums.State.Pressed)
 
-		Using b1 As New SolidBrush(back)
-			e.Graphics.FillRectangle(b1, rect)
+		Using b As New SolidBrush(back)
+			e.Graphics.FillRectangle(b, rect)
 		End Using
 
 		' Two lines at y = 2: a 2-pixel translucent white line, then a 1-pixel dark grey line

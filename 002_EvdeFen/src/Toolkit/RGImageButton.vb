@@ -506,8 +506,7 @@ Public Class RGImageButton
     ''' </summary>
     Private Function GetCaptionSize(graphics As Graphics, caption As String) As Size
         Dim textsize = graphics.MeasureString(caption, Font)
-        Dim textHeight As Size = New Size(CType(Math.Ceiling(textsize.Width), Integer), CType(Math.Ceiling(textsize.Height), Integer))
-        Return textHeight
+        Return New Size(CType(Math.Ceiling(textsize.Width), Integer), CType(Math.Ceiling(textsize.Height), Integer))
     End Function
 
     ''' <summary>
@@ -905,7 +904,7 @@ Public Class RGImageButton
 
         ' Hovering and being checked share the selected fill. A pressed button gets a 2 px border.
         If (_state And State.Hover) = State.Hover OrElse
-        (CheckedMode AndAlso CType(Checked, Boolean)) Then
+        (CheckedMode AndAlso Checked) Then
             Using backY As GraphicsPath = Functions.DrawRoundRect(rectBounds, 2)
                 Using backBrush As LinearGradientBrush = New LinearGradientBrush(rectBounds, If(RgManager.GetGradientSelected(), RgManager.GetOtherSelectedColor(), RgManager.GetBaseSelectedColor()), RgManager.GetBaseSelectedColor(), LinearGradientMode.Vertical)
                     backBrush.Blend = Functions.GetGradientBlend()
@@ -919,7 +918,7 @@ Public Class RGImageButton
                     graphics.DrawPath(borderPen, backY)
                 End Using
             End Using
-        ElseIf (CheckedMode AndAlso Not CType(Checked, Boolean)) Then
+        ElseIf (CheckedMode AndAlso Not Checked) Then
             Using backY As GraphicsPath = Functions.DrawRoundRect(rectBounds, 2)
                 Using borderPen As Pen = New Pen(CheckedBorderColor, 2)
                     graphics.DrawPath(borderPen, backY)
@@ -928,7 +927,7 @@ Public Class RGImageButton
         End If
 
         ' A checked toggle also gets a CheckedLightColor line along its bottom edge.
-        If CheckedMode AndAlso CType(Checked, Boolean) Then
+        If CheckedMode AndAlso Checked Then
             Using borderPen As Pen = New Pen(CheckedLightColor, 2)
                 borderPen.StartCap = LineCap.Round
                 borderPen.EndCap = LineCap.Round

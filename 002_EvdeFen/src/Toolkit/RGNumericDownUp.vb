@@ -34,9 +34,9 @@ Public Class RGNumericDownUp : Inherits NumericUpDown
         DoubleBuffered = True
         SetRgStyle(Nothing, Nothing)
         ' The hidden child's bounds are still used for hit-testing and drawing the arrows.
-        Dim txt = Controls(0)
-        txt.Visible = False
-        SetButtons(txt)
+        Dim buttons = Controls(0)
+        buttons.Visible = False
+        SetButtons(buttons)
         ' The shared palette event keeps the focus border colour in step with palette changes.
         AddHandler RgManager.GlobalPaleteChanged, AddressOf SetRgStyle
     End Sub
@@ -72,11 +72,10 @@ Public Class RGNumericDownUp : Inherits NumericUpDown
 
     Protected Overrides Sub OnSizeChanged(e As EventArgs)
         MyBase.OnSizeChanged(e)
-        Dim txt = Controls(0)
+        Dim buttons = Controls(0)
         ' The child is resized with the control, so the arrow rectangles and paths are rebuilt
         ' from its new bounds.
-        SetButtons(txt)
-        txt = Controls(1)
+        SetButtons(buttons)
         mousePos = Nothing
         Invalidate()
     End Sub

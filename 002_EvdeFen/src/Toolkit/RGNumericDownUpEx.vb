@@ -224,7 +224,7 @@ Partial Public Class RGNumericDownUpEx : Inherits UserControl
         Value = tx
     End Sub
 
-    Private Sub pn_button_GotFocus(sender As Object, e As EventArgs) Handles txt_data.GotFocus
+    Private Sub txt_data_GotFocus(sender As Object, e As EventArgs) Handles txt_data.GotFocus
         ' Focus events of the inner text box are forwarded, because the container itself does not
         ' hold focus while typing.
         OnGotFocus(e)

@@ -33,7 +33,7 @@ Public Class RgButton
 
 #End Region
 
-    Private Sub RgPanel_Disposed(sender As Object, e As EventArgs) Handles Me.Disposed
+    Private Sub RgButton_Disposed(sender As Object, e As EventArgs) Handles Me.Disposed
         RemoveHandler RgManager.GlobalPaleteChanged, AddressOf OnGlobalPaletteChange
     End Sub
 

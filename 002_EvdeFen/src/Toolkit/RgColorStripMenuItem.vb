@@ -185,7 +185,6 @@ Public Class RgColorStripMenuItem
 		' Swatches start 30 pixels in, past the image margin, plus 6 more.
 		Dim offsetLeft As Integer = 30
 		Dim mRectagle As New Rectangle(itemRect.X + offsetLeft, itemRect.Y, itemRect.Width - offsetLeft - 1, itemRect.Height)
-		Dim mWidth As Integer = Me._colorWidth * Me._colorItems.Count + Me._interval * Me._colorItems.Count - 1
 
 		mRectagle.X = mRectagle.X + 6
 		mRectagle.Width = Me._colorWidth

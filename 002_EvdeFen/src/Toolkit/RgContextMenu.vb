@@ -17,7 +17,7 @@ Public Class RgContextMenu
 		Renderer = New ContextMenuRenderer()
 	End Sub
 
-	Private Sub RgPanel_Disposed(sender As Object, e As EventArgs) Handles Me.Disposed
+	Private Sub RgContextMenu_Disposed(sender As Object, e As EventArgs) Handles Me.Disposed
 		RemoveHandler RgManager.GlobalPaleteChanged, AddressOf OnGlobalPaletteChange
 	End Sub
 

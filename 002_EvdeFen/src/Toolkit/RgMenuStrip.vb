@@ -25,7 +25,7 @@ Public Class RgMenuStrip
 		Renderer = New MenuRenderer(Me)
 	End Sub
 
-	Private Sub RgPanel_Disposed(sender As Object, e As EventArgs) Handles Me.Disposed
+	Private Sub RgMenuStrip_Disposed(sender As Object, e As EventArgs) Handles Me.Disposed
 		RemoveHandler RgManager.GlobalPaleteChanged, AddressOf OnGlobalPaletteChange
 	End Sub
 

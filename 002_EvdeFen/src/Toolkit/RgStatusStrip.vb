@@ -22,7 +22,7 @@ Public Class RgStatusStrip
         basePalette = RgManager.GetBasePalette()
         SetPalette()
     End Sub
-    Private Sub RgPanel_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+    Private Sub RgStatusStrip_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
         RemoveHandler RgManager.GlobalPaleteChanged, AddressOf OnGlobalPaletteChange
     End Sub
     Private Sub OnGlobalPaletteChange(sender As Object, e As EventArgs)
