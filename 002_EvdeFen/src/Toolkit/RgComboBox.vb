@@ -187,10 +187,10 @@ Namespace Toolkit
         End Property
         '':::Установка цветов и стилей палитры по умолчанию
         Private Sub SetRgStyle(sender As Object, e As EventArgs)
-            Dim papleteType = RgManager.GetPaleteType()
+            Dim paleteType = RgManager.GetPaleteType()
             ' Base and Custom palettes take colours from RgManager. Any other palette type falls
             ' back to fixed grey and system highlight colours.
-            If papleteType = Enums.PaleteType.Base OrElse papleteType = Enums.PaleteType.Custom Then
+            If paleteType = Enums.PaleteType.Base OrElse paleteType = Enums.PaleteType.Custom Then
                 _backColor = Color.White
                 _iconColor = RgManager.GetBasePalette().ButtonPalette.GetBackColor(_style, Enums.State.Normal)
                 _foreSelectedColor = RgManager.GetForeSelectedColor()
@@ -399,9 +399,7 @@ Namespace Toolkit
                             sb.Color = SystemColors.Highlight
                             graphics.FillRectangle(sb, r)
                             sb.Color = SystemColors.HighlightText
-                            Using p As Pen = New Pen(sb)
-                                graphics.DrawString(combo.Text, MyBase.Font, sb, txtRect.Location)
-                            End Using
+                            graphics.DrawString(combo.Text, MyBase.Font, sb, txtRect.Location)
                             graphics.ResetClip()
                         End If
                     End If

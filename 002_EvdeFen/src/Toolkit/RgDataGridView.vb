@@ -23,11 +23,8 @@ Public Class RgDataGridView
     Private _headerLineAlignment As StringAlignment = StringAlignment.Center
     Private _font As Font = New Font("Segoe UI", 10)
     Private _showNumberRow As Boolean = False
-    ''' <summary>
-    ''' Nothing assigns 0 to an Integer, so the scroll position starts at 0.
-    ''' </summary>
-    Private scrollPosition As Integer = Nothing
-    Private oldWidthValue As Integer = Nothing
+    Private scrollPosition As Integer
+    Private oldWidthValue As Integer
     Private _borderColor As Color = Color.LightGray
     Private _focusedBorderColor As Color = Color.Orange
     Private _selectedColor As Color = Color.Empty
@@ -316,7 +313,7 @@ Public Class RgDataGridView
 
     Friend Sub PaintSortedButton(e As DataGridViewCellPaintingEventArgs)
         ' Not RowIndex <> -1 means RowIndex = -1, so only column header cells get an arrow.
-        If e.ColumnIndex >= 0 AndAlso Not e.RowIndex <> -1 Then
+        If e.ColumnIndex >= 0 AndAlso e.RowIndex = -1 Then
             If Me.SortedColumn IsNot Nothing AndAlso Me.SortedColumn.Index = e.ColumnIndex Then
                 ' The 10x10 box is centred on the header height. For a 25 pixel cell, Y + (24 / 2
                 ' - 5) = Y + 7, which puts the box centre at Y + 12. Inflate then shrinks it to
@@ -588,7 +585,7 @@ Public Class RgDataGridView
                     Try
                         ' The selected cell collection itself is the drag data. DoDragDrop does
                         ' not return until the drop is finished or cancelled.
-                        Dim dropEffect = Me.DoDragDrop(SelectedCells, DragDropEffects.All)
+                        Me.DoDragDrop(SelectedCells, DragDropEffects.All)
                     Catch ex As Exception
                     End Try
                 End If
@@ -612,9 +609,7 @@ Public Class RgDataGridView
 
         ' -1 means no drop target is set, and then no outline is drawn.
         If currentInputDropIndex > -1 AndAlso currentInputDropIndex < Rows.Count Then
-            Dim rectBounds As Rectangle
-
-            rectBounds = New Rectangle()
+            Dim rectBounds As New Rectangle()
 
             ' The rightmost visible column gives the right edge of the outline. The leftmost
             ' visible column found next gives the left edge and the height, so the outline spans

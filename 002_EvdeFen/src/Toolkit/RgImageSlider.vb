@@ -130,12 +130,12 @@ Public Class RgImageSlider
 
 #Region " OTHER PROPS "
     ''' <summary>
-    ''' Palette type 0 uses the selected-border colour for the arrows. Any other palette uses the
+    ''' The TalleDor palette uses the selected-border colour for the arrows. Any other palette uses the
     ''' button back colour for RG_Style in the Normal state.
     ''' </summary>
     Private Sub SetRgStyle(sender As Object, e As EventArgs)
         activeColor = RgManager.GetBorderSelectedColor()
-        If RgManager.GetPaleteType() <> 0 Then
+        If RgManager.GetPaleteType() <> Enums.PaleteType.TalleDor Then
             activeColor = RgManager.GetBasePalette().ButtonPalette.GetBackColor(_style, Enums.State.Normal)
         End If
         Invalidate()
@@ -481,14 +481,13 @@ Public Class RgImageSlider
     Protected Overrides Sub WndProc(ByRef m As Message)
         MyBase.WndProc(m)
         ' The border is skipped when BorderStyle is None.
-        If m.Msg <> WM_NCPAINT OrElse BorderStyle = 0 Then
+        If m.Msg <> WM_NCPAINT OrElse BorderStyle = BorderStyle.None Then
             Return
         End If
-        Dim colorPen = _borderColor
         Dim hdc As IntPtr = GetWindowDC(Me.Handle)
         Using g As Graphics = Graphics.FromHdc(hdc)
 
-            Using borderPen = New Pen(colorPen)
+            Using borderPen = New Pen(_borderColor)
                 ' The window DC starts at the outer corner. Width - 1 and Height - 1 keep the 1 px
                 ' pen inside the window.
                 g.DrawRectangle(borderPen, New Rectangle(0, 0, Me.Width - 1, Me.Height - 1))

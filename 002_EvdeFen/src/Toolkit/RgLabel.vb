@@ -85,7 +85,7 @@ Public Class RgLabel
     ''' </summary>
     Protected Overrides Sub WndProc(ByRef m As Message)
         MyBase.WndProc(m)
-        If m.Msg <> WM_NCPAINT OrElse BorderStyle = 0 Then
+        If m.Msg <> WM_NCPAINT OrElse BorderStyle = BorderStyle.None Then
             Return
         End If
         Dim colorPen = _borderColor

@@ -82,7 +82,7 @@ Public Class RgLinkLabel
     ''' </summary>
     Protected Overrides Sub WndProc(ByRef m As Message)
         MyBase.WndProc(m)
-        If m.Msg <> WM_NCPAINT OrElse Me.BorderStyle = 0 Then
+        If m.Msg <> WM_NCPAINT OrElse Me.BorderStyle = BorderStyle.None Then
             Return
         End If
         Dim colorPen = _borderColor
