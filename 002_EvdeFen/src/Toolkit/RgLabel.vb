@@ -88,11 +88,10 @@ Public Class RgLabel
         If m.Msg <> WM_NCPAINT OrElse BorderStyle = BorderStyle.None Then
             Return
         End If
-        Dim colorPen = _borderColor
         Dim hdc As IntPtr = GetWindowDC(Me.Handle)
         Using g As Graphics = Graphics.FromHdc(hdc)
 
-            Using borderPen = New Pen(colorPen)
+            Using borderPen = New Pen(_borderColor)
                 g.DrawRectangle(borderPen, New Rectangle(0, 0, Me.Width - 1, Me.Height - 1))
             End Using
 

@@ -109,7 +109,7 @@ Public Class RgMenuStrip
 		End Set
 	End Property
 
-	Private Sub RgPanel_EnabledChanged(sender As Object, e As EventArgs) Handles Me.EnabledChanged
+	Private Sub RgMenuStrip_EnabledChanged(sender As Object, e As EventArgs) Handles Me.EnabledChanged
 		If Me.Enabled Then
 			State = Enums.State.Normal
 		Else

@@ -145,10 +145,8 @@ Namespace Toolkit
                             If System.Text.RegularExpressions.Regex.Match(clHtml, "\{\\rtf\d+").Success Then
                                 SetRTF(clHtml)
                             Else
-                                Dim ok = MsgBox($"Не удалось вставить фрагмент HTML!{vbCrLf}{vbCrLf}Вставить фрагмент как обычный текст?", Microsoft.VisualBasic.MsgBoxStyle.Question + Microsoft.VisualBasic.MsgBoxStyle.YesNo)
-                                If ok <> MsgBoxResult.Yes Then
-
-                                Else
+                                Dim ok = MsgBox($"Не удалось вставить фрагмент HTML!{vbCrLf}{vbCrLf}Вставить фрагмент как обычный текст?", MsgBoxStyle.Question + MsgBoxStyle.YesNo)
+                                If ok = MsgBoxResult.Yes Then
                                     Paste(DataFormats.GetFormat(DataFormats.Text))
                                 End If
                             End If

@@ -83,36 +83,36 @@ Namespace Toolkit
 
         Private Sub SetImage(mColor As Color)
             Try
-                ' Stays 0 for unlisted types, and "If mFlag" treats 0 as False, so no image is
+                ' Stays 0 for unlisted types, and "If iconSlot" treats 0 as False, so no image is
                 ' drawn for them.
-                Dim mFlag As Integer = Nothing
+                Dim iconSlot As Integer
                 Select Case ButtonType
                     Case RichBox.ButtonType.Bold
-                        mFlag = 1
+                        iconSlot = 1
                     Case RichBox.ButtonType.Italic
-                        mFlag = 2
+                        iconSlot = 2
                     Case RichBox.ButtonType.Underline
-                        mFlag = 6
+                        iconSlot = 6
                     Case RichBox.ButtonType.Strikeout
-                        mFlag = 3
+                        iconSlot = 3
                     Case RichBox.ButtonType.HAlignmentLeft
-                        mFlag = 48
+                        iconSlot = 48
                     Case RichBox.ButtonType.HAlignmentCentr
-                        mFlag = 47
+                        iconSlot = 47
                     Case RichBox.ButtonType.HAlignmentRirht
-                        mFlag = 49
+                        iconSlot = 49
                     Case RichBox.ButtonType.IndentLeft
-                        mFlag = 44
+                        iconSlot = 44
                     Case RichBox.ButtonType.IndentRight
-                        mFlag = 42
+                        iconSlot = 42
                     Case RichBox.ButtonType.Bullet
-                        mFlag = 56
+                        iconSlot = 56
                 End Select
 
-                If mFlag Then
+                If iconSlot Then
                     ' Icons are stacked vertically in 24-pixel slots, and the top 16x16 of a slot
                     ' is copied. Slot 2 gives rows 48..63.
-                    Dim mV = mFlag * 24
+                    Dim slotTop = iconSlot * 24
 
                     ' The sheet is disposed after copying; only the new 16x16 bitmap is kept as
                     ' Image.
@@ -120,7 +120,7 @@ Namespace Toolkit
                         Dim newbmp = New Bitmap(16, 16)
                         For iX = 0 To 15
                             For iY = 0 To 15
-                                Dim pixelColor = mBmp.GetPixel(iX, iY + mV)
+                                Dim pixelColor = mBmp.GetPixel(iX, iY + slotTop)
                                 ' Pixels equal to Color.Transparent stay empty. Every other pixel
                                 ' takes mColor with its source alpha, so edge smoothing survives
                                 ' but the original colour does not.

@@ -73,15 +73,15 @@ Namespace Toolkit
         ''' ButtonClick. ItemRemoved unhooks them again.
         ''' </summary>
         Private Sub RgRichToolStrip_ItemAdded(sender As Object, e As ToolStripItemEventArgs) Handles Me.ItemAdded
-            Dim buttom = TryCast(e.Item, IRichToolButton)
-            If buttom IsNot Nothing Then
-                AddHandler buttom.ButtonClick, AddressOf ButtonClick
+            Dim button = TryCast(e.Item, IRichToolButton)
+            If button IsNot Nothing Then
+                AddHandler button.ButtonClick, AddressOf ButtonClick
             End If
         End Sub
         Private Sub RgRichToolStrip_ItemRemoved(sender As Object, e As ToolStripItemEventArgs) Handles Me.ItemRemoved
-            Dim buttom = TryCast(e.Item, IRichToolButton)
-            If buttom IsNot Nothing Then
-                RemoveHandler buttom.ButtonClick, AddressOf ButtonClick
+            Dim button = TryCast(e.Item, IRichToolButton)
+            If button IsNot Nothing Then
+                RemoveHandler button.ButtonClick, AddressOf ButtonClick
             End If
         End Sub
 
@@ -89,9 +89,9 @@ Namespace Toolkit
             ' Clicks before any box has reported a selection do nothing.
             If rBox Is Nothing Then Exit Sub
 
-            Dim buttom = TryCast(sender, IRichToolButton)
-            If buttom IsNot Nothing Then
-                rBox.SetSelection(buttom.ButtonType)
+            Dim button = TryCast(sender, IRichToolButton)
+            If button IsNot Nothing Then
+                rBox.SetSelection(button.ButtonType)
             End If
 
         End Sub

@@ -106,7 +106,7 @@ Public Class RgStatusStrip
             SetPalette()
         End Set
     End Property
-    Private Sub RgPanel_EnabledChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.EnabledChanged
+    Private Sub RgStatusStrip_EnabledChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.EnabledChanged
         If Enabled Then
             State = Enums.State.Normal
         Else
