@@ -28,7 +28,6 @@ Partial Public Class AutoComplitTextBox : Inherits UserControl
         'Add any initialization after the InitializeComponent() call.
 
         DoubleBuffered = True
-        SetStyle(CType(0, ControlStyles), True)
         SetRgStyle(Nothing, Nothing)
         ' Re-reads the focus border colour whenever the global palette changes.
         AddHandler RgManager.GlobalPaleteChanged, AddressOf SetRgStyle
@@ -262,11 +261,11 @@ Partial Public Class AutoComplitTextBox : Inherits UserControl
             box_KeyDown(box, e)
         ElseIf e.KeyCode = Keys.Up Then
             If box.SelectedIndex > 0 Then
-                box.SelectedIndex() -= 1
+                box.SelectedIndex -= 1
             End If
         ElseIf e.KeyCode = Keys.Down Then
             If box.SelectedIndex < box.Items.Count - 1 Then
-                box.SelectedIndex() += 1
+                box.SelectedIndex += 1
             End If
         Else
             Dim ac As String = txt.Text.Trim
@@ -275,18 +274,18 @@ Partial Public Class AutoComplitTextBox : Inherits UserControl
             ' Takes the first run of digits in the text. Any item that contains those digits is
             ' also offered, so "ab12" suggests "x12y". With no digits, Value is empty and only the
             ' prefix rule applies.
-            Dim z = System.Text.RegularExpressions.Regex.Match(ac, "\d+").Value
-            Dim it = Items.Where(Function(q) q.StartsWith(ac, StringComparison.CurrentCultureIgnoreCase) OrElse (z.Count <> 0 AndAlso q.Contains(z)))
+            Dim digits = System.Text.RegularExpressions.Regex.Match(ac, "\d+").Value
+            Dim matches = Items.Where(Function(q) q.StartsWith(ac, StringComparison.CurrentCultureIgnoreCase) OrElse (digits.Count <> 0 AndAlso q.Contains(digits)))
 
-            If it.Count > 0 Then
+            If matches.Count > 0 Then
                 ' If the only suggestion already equals the trimmed text exactly, including case,
                 ' the list is closed instead of shown.
-                If it.Count = 1 AndAlso it(0) = ac Then
+                If matches.Count = 1 AndAlso matches(0) = ac Then
                     dropDown.Close()
                     Exit Sub
                 End If
                 box.Items.Clear()
-                For Each item In it
+                For Each item In matches
                     box.Items.Add(item)
                 Next
                 box.SelectedIndex = 0

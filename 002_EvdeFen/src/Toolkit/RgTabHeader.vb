@@ -363,7 +363,7 @@ Public Class RgTabHeader : Inherits UserControl
         End If
 
         right += TabPadding
-        rectAdd = New Rectangle(right, CInt(Me.Height / 2 - 22 / 2), 22, 22)
+        rectAdd = New Rectangle(right, CInt(Me.Height / 2 - TAB_SPECBUTTON_HEIHT / 2), TAB_SPECBUTTON_WIDTH, TAB_SPECBUTTON_HEIHT)
         right = rectAdd.Right + TabPadding
         gr.FillRectangle(Brushes.Red, rectAdd)
         Return right

@@ -262,8 +262,6 @@ Namespace Toolkit
     End Sub
 
     Private Function MoveNodeDown(nod As TreeNode, toNode As TreeNode) As Boolean
-      Dim parent As TreeNode = nod.Parent
-
       ' Collapsing first makes NextVisibleNode skip nod's own children, so the target is the node
       ' after nod's subtree. The toNode argument is replaced here.
       nod.Collapse()
@@ -406,9 +404,7 @@ Namespace Toolkit
 
     Protected Overrides ReadOnly Property CreateParams() As CreateParams
       Get
-        Dim ccp As CreateParams
-
-        ccp = MyBase.CreateParams
+        Dim ccp As CreateParams = MyBase.CreateParams
         ' Adds the well-known WS_EX_COMPOSITED extended style, so Windows paints this window and
         ' its children bottom-to-top with double buffering, which cuts flicker from owner drawing.
         ccp.ExStyle = ccp.ExStyle Or &H2000000
@@ -570,8 +566,6 @@ Namespace Toolkit
         Dim draggedNode As TreeNode = TryCast(drgevent.Data.GetData(GetType(TreeNode)), TreeNode)
 
         If draggedNode IsNot Nothing Then
-          Dim parent As TreeNode = draggedNode.Parent
-
           If draggedNode IsNot Nothing Then
             Me.BeginUpdate()
             If hoveringNode Is Nothing Then
@@ -658,11 +652,6 @@ Namespace Toolkit
       ElseIf RgManager.GetPaleteType <> Enums.PaleteType.other Then
         colorText = RgManager.GetBasePalette.PanelPalette.GetContentColor(_style, Enums.State.Normal)
       End If
-
-      Dim alignStringFormat As New StringFormat() With {
-         .Alignment = StringAlignment.Near,
-         .LineAlignment = StringAlignment.Center
-        }
 
       ' ClearType is set only for the text, then reset, because the same Graphics draws the other
       ' parts of the node.

@@ -40,7 +40,7 @@ Namespace Toolkit
             Set(value As Integer)
                 ' Widths are clamped to at least 50, so 30 becomes 50. Changing the width raises
                 ' no event.
-                If value < 50 Then value = 50
+                If value < RgTabHeader.TAB_MIN_WIDTH Then value = RgTabHeader.TAB_MIN_WIDTH
                 _width = value
             End Set
         End Property
@@ -145,7 +145,7 @@ Namespace Toolkit
         Private _caption As String = "Вкладка"
         Private _displayCaption As String
         Private _specButton As Enums.TabSpecButton = Enums.TabSpecButton.None
-        Private _width As Integer = 50
+        Private _width As Integer = RgTabHeader.TAB_MIN_WIDTH
         Private _Visible As Boolean = True
 
 #End Region
