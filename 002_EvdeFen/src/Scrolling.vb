@@ -18,10 +18,10 @@ Public Class Scrolling
     Private HSetCursor As Boolean
     Private VSetCursor As Boolean
     Public Sub DrawScrollining(hWnd As IntPtr, ByRef m As Message)
-        ' For &H10 nothing is drawn at all.
-        If m.Msg = &H10 Then Return
+        ' For WM_CLOSE nothing is drawn at all.
+        If m.Msg = USER32.WM.CLOSE Then Return
         Select Case m.Msg
-            Case &H5, &H47, &H83, &H85
+            Case USER32.WM.SIZE, USER32.WM.WINDOWPOSCHANGED, USER32.WM.NCCALCSIZE, USER32.WM.NCPAINT
                 Dim r = New USER32.RECT
                 USER32.GetWindowRect(hWnd, r)
                 ' The cached bar rectangles are made relative to the window's top-left because
@@ -42,13 +42,13 @@ Public Class Scrolling
                 rectHScroll = New Rectangle(s.rcScrollBar.Left - r.Left, s.rcScrollBar.Top - r.Top, s.rcScrollBar.Right - s.rcScrollBar.Left, s.rcScrollBar.Bottom - s.rcScrollBar.Top)
 
                 DrawBars(hWnd, ScrollPositon.Vertical Or ScrollPositon.Horisontal)
-            Case &H115
+            Case USER32.WM.VSCROLL
                 DrawBars(hWnd, ScrollPositon.Vertical)
 
-            Case &H114
+            Case USER32.WM.HSCROLL
                 DrawBars(hWnd, ScrollPositon.Horisontal)
 
-            Case &H84
+            Case USER32.WM.NCHITTEST
                 ' Compares m.Result, so a bar is picked only if the hit-test result was already
                 ' filled in before this call.
                 If m.Result = CType(USER32.RESULT.HTVSCROLL, IntPtr) Then
@@ -57,7 +57,7 @@ Public Class Scrolling
                     DrawBars(hWnd, ScrollPositon.Horisontal)
 
                 End If
-            Case &H20
+            Case USER32.WM.SETCURSOR
                 ' The low word of LParam carries the hit-test code. The flags limit repaints to
                 ' one per entry into or exit from a bar instead of one per cursor message.
                 Select Case USER32.PARAM.SignedLOWORD(m.LParam)

@@ -528,8 +528,6 @@ Public Class TreeViewNew
 #Region "ctor"
     Public Sub New()
 
-        SetStyle(Nothing, True)
-
         InitializeComponent()
         AutoScroll = True
         DoubleBuffered = True
@@ -1111,7 +1109,7 @@ Public Class TreeViewNew
                 Not dragBoxFromMouseDown.Contains(e.Location) Then
 
                 Try
-                    Dim dropEffect = DoDragDrop(New DropData(Me, SelectedNodes), DragDropEffects.All)
+                    DoDragDrop(New DropData(Me, SelectedNodes), DragDropEffects.All)
                     fl_Down = False
                 Catch ex As Exception
                 End Try
@@ -1233,21 +1231,21 @@ Public Class TreeViewNew
 
         Dim idNode = GetIndex(location)
         If idNode > -1 Then
-            Dim rectTxt = drawNodes.Values(idNode)
+            Dim nodeItem = drawNodes.Values(idNode)
             Dim rect = drawNodes.Keys(idNode)
 
             ' A node cannot be dropped on itself or on one of its descendants. The empty pointNew
             ' left here reaches movePoint, and OnMouseUp skips the move.
             If idNode = SelectIndex OrElse IsChildrenNod(SelectIndex, idNode) Then
                 'Не верное перемещение
-            ElseIf location.X > rectTxt.TextRectagle.X + SING_SIZE Then
+            ElseIf location.X > nodeItem.TextRectagle.X + SING_SIZE Then
                 parentMoveIdNew = idNode
-                pointNew = New Point(rectTxt.TextRectagle.X - 4, rect.Bottom)
+                pointNew = New Point(nodeItem.TextRectagle.X - 4, rect.Bottom)
 
             Else
                 'Проверка вложенности  
                 For prNodId = idNode - 1 To 0 Step -1
-                    If rectTxt.mNode("parentId") = drawNodes.Values(prNodId).mNode("id") Then
+                    If nodeItem.mNode("parentId") = drawNodes.Values(prNodId).mNode("id") Then
                         parentMoveIdNew = prNodId
                         Exit For
                     End If
@@ -1571,7 +1569,7 @@ Public Class TreeViewNew
         ' Width is the caption width plus 20 px, plus AddedCaptionWidth, plus the icon and
         ' checkbox widths with 4 px gaps. It only feeds AutoScrollMinSize; the row rectangle's
         ' height is always mItemHeight.
-        Dim widthTxt = gr.MeasureString(CType(nod("caption"), String), Me.Font).Width + 8 + 12 + AddedCaptionWidth(nod, gr, Me.Font)
+        Dim widthTxt = gr.MeasureString(CType(nod("caption"), String), Me.Font).Width + 8 + SING_SIZE + AddedCaptionWidth(nod, gr, Me.Font)
         If GetNodesCount(nod) <> 0 Then
             If ImageItemParent IsNot Nothing Then widthTxt += ImageItemSize.Width + 4
         Else
@@ -1737,12 +1735,10 @@ Public Class TreeViewNew
 
     Public Function HitTestNode(location As Point) As NodeDrawItem
         location -= ScrollToControl(Me)
-        Dim index = 0
         For Each nod As KeyValuePair(Of Rectangle, NodeDrawItem) In drawNodes
             If nod.Key.Y <= location.Y AndAlso nod.Key.Bottom >= location.Y Then
                 Return nod.Value
             End If
-            index += 1
         Next
 
         Return Nothing
